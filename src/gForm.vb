@@ -35,6 +35,8 @@ Public Class gForm
         For i = 0 To ds.Tables(dg.DataMember).Columns.Count - 1
             ' dirPath gets no column style, so the grid does not show it.
             If ds.Tables(dg.DataMember).Columns(i).ColumnName = "dirPath" Then Continue For
+            ' So does a column that createDS hid (visible="false").
+            If ds.Tables(dg.DataMember).Columns(i).ColumnMapping = MappingType.Hidden Then Continue For
 
             dgTxtColStyle = New swCP3report.dgTxtColStyle.dgTxtColStyle
             dgTxtColStyle.MappingName = ds.Tables(dg.DataMember).Columns(i).ColumnName
