@@ -136,9 +136,14 @@ Public Class fDirSel
         ' initialised again.
         dgForm.gForm_Initalize()
 
+        ' A report hidden by Select Directory keeps DialogResult Cancel, and Mono then closes it,
+        ' ending the program, when it is hidden the next time.
+        dgForm.DialogResult = DialogResult.None
         dgForm.ShowDialog(Me)
         ' ShowDialog is modal, so this line runs only after the grid form closes.
         dgForm.TopMost = True
+        ' Mono leaves this window disabled when the report was hidden rather than closed.
+        Me.Enabled = True
 
     End Sub
 

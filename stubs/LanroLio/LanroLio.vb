@@ -1,8 +1,10 @@
 ' Stand-in for the API of the CAD program (LanroLio), a host that is not rebuilt here. It keeps
-' the documents it has open and tells their handlers when one of them is closed; it shows and
-' edits nothing.
+' the documents it has open and tells their handlers when one of them is closed. Its window only
+' lists the open documents, and Close Document closes the one picked, as the user would in the
+' CAD program; it shows and edits no model.
 Imports System.Collections.Generic
 Imports System.IO
+Imports System.Windows.Forms
 
 Namespace LanroLio
 
@@ -24,7 +26,31 @@ Namespace LanroLio
         ' One host holds the open documents, whichever instance opened them.
         Private Shared openDocs As New Dictionary(Of String, ModelDoc2)(StringComparer.OrdinalIgnoreCase)
 
+        Private Shared hostWindow As Form
+        Private Shared docList As ListBox
+
         Public Property Visible() As Boolean Implements LanroLio.Visible
+            Get
+                Return hostWindow IsNot Nothing AndAlso hostWindow.Visible
+            End Get
+            Set(ByVal value As Boolean)
+                If value And hostWindow Is Nothing Then
+                    ' Owned by the active window, so that a modal window does not shut it out.
+                    hostWindow = New Form With {.Text = "LanroLio [stand-in]", .Owner = Form.ActiveForm, .ShowInTaskbar = False}
+                    docList = New ListBox With {.Dock = DockStyle.Fill}
+                    Dim closeButton As New Button With {.Text = "Close Document", .Dock = DockStyle.Bottom}
+                    AddHandler closeButton.Click, Sub() If docList.SelectedItem IsNot Nothing Then CloseDoc(CStr(docList.SelectedItem))
+                    hostWindow.Controls.Add(docList)
+                    hostWindow.Controls.Add(closeButton)
+                    listDocs()
+                End If
+                If hostWindow IsNot Nothing Then hostWindow.Visible = value
+            End Set
+        End Property
+
+        Private Shared Sub listDocs()
+            If docList IsNot Nothing Then docList.DataSource = New List(Of String)(openDocs.Keys)
+        End Sub
 
         Public Function OpenDoc6(ByVal FileName As String, ByVal Type As Integer, ByVal Options As Integer, ByVal Configuration As String, ByRef Errors As Integer, ByRef Warnings As Integer) As ModelDoc2 Implements LanroLio.OpenDoc6
             Errors = 0
@@ -44,6 +70,7 @@ Namespace LanroLio
                     Return Nothing
             End Select
             openDocs(FileName) = doc
+            listDocs()
             Return doc
         End Function
 
@@ -54,6 +81,7 @@ Namespace LanroLio
             Dim doc As ModelDoc2 = Nothing
             If openDocs.TryGetValue(FileName, doc) Then
                 openDocs.Remove(FileName)
+                listDocs()
                 doc.Destroy()
             End If
         End Sub
