@@ -1,23 +1,15 @@
-Imports System.Collections
-Imports System.Data
+Imports System.Windows.Forms
 
 Namespace myDataGrid
 
     Partial Public Class myDataGrid
 
         ''' <summary>
-        ''' Makes the grid show the rows of _dt in the order of _dt.Rows. A view with no sort may
-        ''' list a row put in place by InsertAt at the end, so the rows are added again in order.
+        ''' Makes the grid show the rows of _dt as they now stand: its binding manager reads the
+        ''' bound table again.
         ''' </summary>
         Public Sub updateDS()
-            Dim rowValues As New ArrayList
-            For Each drow As DataRow In _dt.Rows
-                rowValues.Add(drow.ItemArray)
-            Next
-            _dt.Rows.Clear()
-            For Each values As Object() In rowValues
-                _dt.Rows.Add(values)
-            Next
+            CType(BindingContext(DataSource, DataMember), CurrencyManager).Refresh()
         End Sub
 
     End Class

@@ -1,0 +1,86 @@
+''' <summary>The grid's mouse work and its row menu (myDataGrid).</summary>
+Public Class GridTests
+    Inherits ReportTest
+
+    Protected Sub makeFiveParts()
+        Dim materials() As String = {"Steel", "Brass", "Steel", "bolt's steel", "Aluminium"}
+        For i As Integer = 0 To 4
+            makePart(Path.Combine(dir, "abcde".Substring(i, 1) & ".sldprt"), "PartNo=P-" & (5 - i), "Material=" & materials(i), "Finish=F" & i)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub DraggingARowHeaderMovesTheRowUnlessASortIsOn()
+        makeFiveParts()
+        openReport(dir, False, Sub(report)
+                                   Dim before() As String = shownRows("fileName")
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, rowHeader(report.dg, 1))
+                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, rowHeader(report.dg, 3))
+                                   Dim moved() As String = {before(0), before(2), before(3), before(1), before(4)}
+                                   Assert.Equal(moved, shownRows("fileName"))
+                                   Assert.Equal(moved, myDataGrid.myDataGrid._dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("fileName"))))
+
+                                   popMenu(report.dg, columnHeader(report.dg, 1), "S&ort Ascending")
+                                   Dim sorted() As String = shownRows("fileName")
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, rowHeader(report.dg, 0))
+                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, rowHeader(report.dg, 4))
+                                   Assert.Equal(sorted, shownRows("fileName"))
+                                   Assert.Equal(moved, myDataGrid.myDataGrid._dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("fileName"))))
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingAColumnHeaderMovesTheColumn()
+        makeFiveParts()
+        openReport(dir, False, Sub(report)
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, columnHeader(report.dg, 0))
+                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, columnHeader(report.dg, 2))
+                                   Assert.Equal({"fileName", "PartNo", "serNum", "Description"}, gridColumns(report.dg).Take(4))
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HoveringACellShowsTheRowsFileName()
+        makeFiveParts()
+        openReport(dir, False, Sub(report)
+                                   Dim cell As Drawing.Rectangle = report.dg.GetCellBounds(2, 3)
+                                   Dim inCell As New Drawing.Point(cell.X + 2, cell.Y + 2)
+                                   ' A click first ends any earlier right-click, whose release went to its menu.
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, inCell)
+                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, inCell)
+                                   mouse(report.dg, "OnMouseMove", MouseButtons.None, inCell)
+                                   Dim tip As ToolTip = CType(privateField(report.dg, "toolTip1"), ToolTip)
+                                   Assert.Equal(shownRows("fileName")(2), tip.GetToolTip(report.dg))
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RemovedRowsAreListedByFileNameAndAddedBackAtTheEnd()
+        makeFiveParts()
+        openReport(dir, False, Sub(report)
+                                   Dim before() As String = shownRows("fileName")
+                                   popMenu(report.dg, rowHeader(report.dg, 1), "&Remove Row")
+                                   popMenu(report.dg, rowHeader(report.dg, 2), "&Remove Row")
+                                   Assert.Equal({before(0), before(2), before(4)}, shownRows("fileName"))
+
+                                   Dim listed() As String = Nothing
+                                   whenDialog(Sub(dlg)
+                                                  Dim rc As showRC = CType(dlg, showRC)
+                                                  listed = rc.lbRC.Items.Cast(Of Object).Select(Function(item) rc.lbRC.GetItemText(item)).ToArray
+                                                  rc.lbRC.ClearSelected()
+                                                  rc.lbRC.SetSelected(1, True)
+                                                  rc.accept.PerformClick()
+                                              End Sub)
+                                   popMenu(report.dg, rowHeader(report.dg, 0), "A&dd Removed Rows...")
+                                   checkDialogs()
+                                   Assert.Equal({before(1), before(3)}, listed)
+                                   Assert.Equal({before(0), before(2), before(4), before(3)}, shownRows("fileName"))
+
+                                   popMenu(report.dg, rowHeader(report.dg, 0), "&Remove Row")
+                                   popMenu(report.dg, rowHeader(report.dg, 0), "Add &All Removed Rows")
+                                   Assert.Equal({before(2), before(4), before(3), before(1), before(0)}, shownRows("fileName"))
+                                   Assert.Equal(0, main.dtErasedRows.Rows.Count)
+                               End Sub)
+    End Sub
+
+End Class
