@@ -83,4 +83,52 @@ Public Class GridTests
                                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub OpenInTheCadProgramLocksTheRowUntilTheCadProgramClosesTheDocument()
+        makePart(Path.Combine(dir, "part.sldprt"), "PartNo=P-1")
+        makePart(Path.Combine(dir, "frame.sldasm"), "PartNo=A-1")
+        openReport(dir, False, Sub(report)
+                                   Dim dg As myDataGrid.myDataGrid = report.dg
+                                   Dim style As DataGridTextBoxColumn = CType(dg.TableStyles("swCP3report").GridColumnStyles("PartNo"), DataGridTextBoxColumn)
+                                   For row As Integer = 0 To 1
+                                       Dim filePath As String = CStr(myDataGrid.myDataGrid._dt.Rows(row)("dirPath"))
+                                       popMenu(dg, rowHeader(dg, row), "Open in SolidWorks")
+                                       Assert.True(CBool(main.dgRowsReadOnly(filePath)))
+                                       Assert.Equal(1, dg.swOpenDocs.Count)
+                                       Dim items As Menu.MenuItemCollection = popMenu(dg, rowHeader(dg, row))
+                                       Assert.False(items.Cast(Of MenuItem).Single(Function(m) m.Text = "Save Row Values to Document").Enabled)
+                                       Dim open As MenuItem = items.Cast(Of MenuItem).Single(Function(m) m.Text = "Open in SolidWorks")
+                                       Assert.True(open.Checked And Not open.Enabled)
+                                       dg.BeginEdit(style, row)
+                                       Assert.False(style.TextBox.Visible)
+
+                                       Dim cad As New LanroLio.LanroLioClass
+                                       cad.CloseDoc(filePath)
+                                       Assert.Equal(0, dg.swOpenDocs.Count)
+                                       Assert.False(CBool(main.dgRowsReadOnly(filePath)))
+                                       Assert.True(popMenu(dg, rowHeader(dg, row)).Cast(Of MenuItem).Single(Function(m) m.Text = "Save Row Values to Document").Enabled)
+                                       dg.BeginEdit(style, row)
+                                       Assert.True(style.TextBox.Visible)
+                                       dg.EndEdit(style, row, True)
+                                   Next
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OpeningAFileOfUnknownTypeIsRefused()
+        makePart(Path.Combine(dir, "part.sldprt"), "PartNo=P-1")
+        openReport(dir, False, Sub(report)
+                                   main.unlockSpecialColumns()
+                                   myDataGrid.myDataGrid._dt.Rows(0)("dirPath") = Path.Combine(dir, "part.txt")
+                                   Dim message As String = Nothing
+                                   whenDialog(Sub(box)
+                                                  message = messageText(box)
+                                                  box.Close()
+                                              End Sub)
+                                   popMenu(report.dg, rowHeader(report.dg, 0), "Open in SolidWorks")
+                                   Assert.Contains("Unknown File Type", message)
+                                   Assert.Equal(0, report.dg.swOpenDocs.Count)
+                               End Sub)
+    End Sub
+
 End Class
