@@ -2,13 +2,6 @@
 Public Class GridTests
     Inherits ReportTest
 
-    Protected Sub makeFiveParts()
-        Dim materials() As String = {"Steel", "Brass", "Steel", "bolt's steel", "Aluminium"}
-        For i As Integer = 0 To 4
-            makePart(Path.Combine(dir, "abcde".Substring(i, 1) & ".sldprt"), "PartNo=P-" & (5 - i), "Material=" & materials(i), "Finish=F" & i)
-        Next
-    End Sub
-
     <Fact>
     Public Sub DraggingARowHeaderMovesTheRowUnlessASortIsOn()
         makeFiveParts()

@@ -76,6 +76,15 @@ Public MustInherit Class ReportTest
         End Using
     End Function
 
+    ''' <summary>a.sldprt to e.sldprt, Part Nos P-5 down to P-1.</summary>
+    Protected Sub makeFiveParts()
+        Dim materials() As String = {"Steel", "Brass", "Steel", "bolt's steel", "Aluminium"}
+        Dim descriptions() As String = {"Bracket", "Plate", "Cover", "M8 ""hex"" \ bolt", "Frame"}
+        For i As Integer = 0 To 4
+            makePart(Path.Combine(dir, "abcde".Substring(i, 1) & ".sldprt"), "PartNo=P-" & (5 - i), "Material=" & materials(i), "Description=" & descriptions(i), "Finish=F" & i)
+        Next
+    End Sub
+
     ''' <summary>Answers the next window that opens, once it shows.</summary>
     Protected Sub whenDialog(ByVal answer As Action(Of Form))
         Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible))

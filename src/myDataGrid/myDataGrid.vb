@@ -753,7 +753,8 @@ Namespace myDataGrid
                                 main.dv.RowFilter = main.dv.RowFilter & " OR (" & colName & term & "'" & _
                                             temp & "')"
                             ElseIf rwvSelRows.rbOR.Checked = True Then
-                                main.dv.RowFilter = main.dv.RowFilter & " AND (" & colName & term & "'" & _
+                                ' The selection so far is grouped, so that AND narrows all of it.
+                                main.dv.RowFilter = "(" & main.dv.RowFilter & ") AND (" & colName & term & "'" & _
                                             temp & "')"
                             Else
                                 ' With neither option checked, the filter is replaced. For
