@@ -501,6 +501,10 @@ Public Class gForm
         For i = 0 To ds1.Tables.Count - 1
             If ds1.Tables(i).TableName <> "swCP3report" Then ds1.Tables(i).Dispose()
         Next
+        ' As in the other exports, only the columns marked for export are written.
+        For Each dc As DataColumn In ds1.Tables("swCP3report").Columns
+            If CInt(ds.Tables("swCP3report").Columns(dc.ColumnName).ExtendedProperties.Item("isPrintColumn")) <> -1 Then dc.ColumnMapping = MappingType.Hidden
+        Next
 
         For Each dRow In dRows
             ' A DataRow belongs to one table only, so its values are copied into a new row of the

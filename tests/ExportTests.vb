@@ -1,0 +1,57 @@
+''' <summary>File > Export CSV, HTML, SQL Script and XML File (gForm).</summary>
+Public Class ExportTests
+    Inherits ReportTest
+
+    Private Shared Function q(ByVal text As String) As String
+        Return text.Replace("~", """")
+    End Function
+
+    <Fact>
+    Public Sub ExportsWriteTheRowsAsFilteredAndSortedAndOnlyTheColumnsMarkedForExport()
+        makeFiveParts()
+        Dim files As String() = {"r.csv", "r.html", "r.sql", "r.xml"}.Select(Function(f) Path.Combine(dir, f)).ToArray
+        openReport(dir, False, Sub(report)
+                                   Dim dg As myDataGrid.myDataGrid = report.dg
+                                   popMenu(dg, columnHeader(dg, 2), "S&ort Ascending")
+                                   whenDialog(Sub(dlg)
+                                                  Dim sr As selRows = CType(dlg, selRows)
+                                                  sr.selNOT.PerformClick()
+                                                  sr.value.Text = "Brass"
+                                                  sr.sel.PerformClick()
+                                              End Sub)
+                                   popMenu(dg, columnHeader(dg, Array.IndexOf(gridColumns(dg), "Material")), "Se&lect Rows...")
+                                   popMenu(dg, columnHeader(dg, Array.IndexOf(gridColumns(dg), "Weight")), "&Don't Export or Print This Column")
+                                   Dim menus() As MenuItem = {report.MenuItem16, report.MenuItem13, report.MenuItem14, report.MenuItem17}
+                                   For i As Integer = 0 To 3
+                                       saveAs(files(i))
+                                       menus(i).PerformClick()
+                                       checkDialogs()
+                                   Next
+                               End Sub)
+
+        ' ~ stands for a double quote.
+        Dim csv() As String = File.ReadAllLines(files(0))
+        Assert.Equal(q("~S#~,~Part No~,~Description~,~Rev~,~Material~,~DrawnBy~,~CheckedBy~,~ApprovedBy~,"), csv(0))
+        Assert.EndsWith(q(",~P-2~,~M8 ~~hex~~ \ bolt~,~~,~bolt's steel~,~~,~~,~~,"), csv(2))
+        Assert.Equal({"P-1", "P-2", "P-3", "P-5"}, csv.Skip(1).Select(Function(l) l.Split(","c)(1).Trim(""""c)))
+
+        Dim html As String = File.ReadAllText(files(1))
+        Assert.Contains("<TD nowrap=true style=background-color:gainsboro align=Left><B>Part No</B></TD>", html)
+        Assert.DoesNotContain("Weight", html)
+        Assert.True(html.IndexOf(">P-1<") < html.IndexOf(">P-2<") And html.IndexOf(">P-3<") < html.IndexOf(">P-5<"))
+        Assert.DoesNotContain(">P-4<", html)
+
+        Dim sql As String = File.ReadAllText(files(2))
+        Assert.Contains("INSERT INTO `swCP3report` (`serNum`,`PartNo`,`Description`,`Revision`,`Material`,`DrawnBy`,`CheckedBy`,`ApprovedBy`) VALUES ('", sql)
+        Assert.Contains(q("','P-2','M8 ~hex~ \\ bolt','','bolt''s steel','','',''),('"), sql)
+        Assert.True(sql.IndexOf("'P-1'") < sql.IndexOf("'P-2'") And sql.IndexOf("'P-3'") < sql.IndexOf("'P-5'"))
+        Assert.DoesNotContain("Weight", sql)
+        Assert.EndsWith("','P-5','Bracket','','Steel','','','');", sql.TrimEnd())
+
+        Dim xml As New Xml.XmlDocument
+        xml.Load(files(3))
+        Assert.Equal({"P-1", "P-2", "P-3", "P-5"}, xml.SelectNodes("//swCP3report/PartNo").Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText))
+        Assert.Equal(0, xml.SelectNodes("//Weight|//Finish|//dirPath").Count)
+    End Sub
+
+End Class
