@@ -21,6 +21,8 @@ lpadmin -d PDF
 if [ -z "$DISPLAY" ]; then
     Xvfb :99 -screen 0 1280x1024x24 -noreset &
     export DISPLAY=:99
+    sleep 1
+    openbox &
 fi
 export PATH="$PWD/stubs/rundll32/bin/Debug/net48:$PATH" MONO_IOMAP=all
 cd src/bin/Debug/net48

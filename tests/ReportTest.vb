@@ -155,14 +155,17 @@ Public MustInherit Class ReportTest
         Dim window As String = search.StandardOutput.ReadLine()
         search.WaitForExit()
         Assert.NotNull(window)
+        Process.Start("xdotool", "windowactivate --sync " & window).WaitForExit()
         For Each key As String In keys
             Threading.Thread.Sleep(1000)
-            Process.Start("xdotool", "key --window " & window & " " & key).WaitForExit()
+            Process.Start("xdotool", "key " & key).WaitForExit()
         Next
     End Sub
 
-    Protected Shared Sub assertEnds(ByVal program As Process)
+    ''' <summary>Runs the steps on a program started by startProgram, and checks that it ended.</summary>
+    Protected Shared Sub assertEnds(ByVal program As Process, ByVal steps As Action)
         Try
+            steps()
             Assert.True(program.WaitForExit(30000))
             Assert.Equal(0, program.ExitCode)
         Finally

@@ -154,10 +154,10 @@ Public Class ReportTests
     Public Sub QuitEndsTheProgram()
         makeParts()
         saveSettings(backslashed(dir), 0, False)
-        Dim program As Process = startProgram()
-        pressKeys("Select Directory", "Return")
-        pressKeys("swCP3report 1.20", "alt+f", "Up", "Return")
-        assertEnds(program)
+        assertEnds(startProgram(), Sub()
+                                       pressKeys("Select Directory", "Return")
+                                       pressKeys("swCP3report 1.20", "alt+f", "Up", "Return")
+                                   End Sub)
     End Sub
 
 End Class

@@ -79,9 +79,7 @@ Public Class SelectDirectoryTests
     <Fact>
     Public Sub CancelWithNoReportOpenEndsTheProgram()
         saveSettings(backslashed(dir), 0, False)
-        Dim program As Process = startProgram()
-        pressKeys("Select Directory", "Escape")
-        assertEnds(program)
+        assertEnds(startProgram(), Sub() pressKeys("Select Directory", "Escape"))
     End Sub
 
 End Class
