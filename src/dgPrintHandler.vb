@@ -147,6 +147,8 @@ Public Class dgPrintHandler
                 PageSetupDialog(False)
             End If
 
+            ' Mono's preview leaves its own print controller on the document, so it is put back.
+            Dim printController As PrintController = myDocumentToPrint.PrintController
             Dim Preview As New PrintPreviewDialog
 
             With Preview
@@ -155,6 +157,7 @@ Public Class dgPrintHandler
                 .StartPosition = FormStartPosition.CenterScreen
                 .ShowDialog()
             End With
+            myDocumentToPrint.PrintController = printController
 
 
         Catch ex As Exception
@@ -297,6 +300,8 @@ Public Class dgPrintHandler
 
             'set text format and display output
             printTxtFormat = New StringFormat
+            ' Mono prints no text that is clipped to its layout rectangle.
+            printTxtFormat.FormatFlags = StringFormatFlags.NoClip
             printTxtFormat.Alignment = StringAlignment.Near
             ev.Graphics.DrawString(strPosTopLeft, headerFont, txtBrush, headerBounds, printTxtFormat)
 
