@@ -34,14 +34,8 @@ Public Class ColumnMenuTests
                                    popMenu(dg, columnHeader(dg, 2), "&Hide Column")
                                    Assert.Equal(all.Except({"PartNo", "Description"}), gridColumns(dg))
 
-                                   Dim listed() As String = Nothing
-                                   whenDialog(Sub(dlg)
-                                                  Dim rc As showRC = CType(dlg, showRC)
-                                                  listed = rc.lbRC.Items.Cast(Of Object).Select(Function(i) rc.lbRC.GetItemText(i)).ToArray
-                                                  rc.lbRC.ClearSelected()
-                                                  rc.lbRC.SetSelected(0, True)
-                                                  rc.accept.PerformClick()
-                                              End Sub)
+                                   Dim listed As New List(Of String)
+                                   pickFromList(0, listed)
                                    popMenu(dg, columnHeader(dg, 0), "&Show Columns...")
                                    checkDialogs()
                                    Assert.Equal({"Part No", "Description"}, listed)

@@ -56,14 +56,8 @@ Public Class GridTests
                                    popMenu(report.dg, rowHeader(report.dg, 2), "&Remove Row")
                                    Assert.Equal({before(0), before(2), before(4)}, shownRows("fileName"))
 
-                                   Dim listed() As String = Nothing
-                                   whenDialog(Sub(dlg)
-                                                  Dim rc As showRC = CType(dlg, showRC)
-                                                  listed = rc.lbRC.Items.Cast(Of Object).Select(Function(item) rc.lbRC.GetItemText(item)).ToArray
-                                                  rc.lbRC.ClearSelected()
-                                                  rc.lbRC.SetSelected(1, True)
-                                                  rc.accept.PerformClick()
-                                              End Sub)
+                                   Dim listed As New List(Of String)
+                                   pickFromList(1, listed)
                                    popMenu(report.dg, rowHeader(report.dg, 0), "A&dd Removed Rows...")
                                    checkDialogs()
                                    Assert.Equal({before(1), before(3)}, listed)

@@ -112,6 +112,17 @@ Public MustInherit Class ReportTest
         Return String.Join("", box.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(box))))
     End Function
 
+    ''' <summary>Answers a list of removed rows or hidden columns: notes what it lists, picks one and accepts.</summary>
+    Protected Sub pickFromList(ByVal index As Integer, ByVal listed As List(Of String))
+        whenDialog(Sub(dlg)
+                       Dim rc As showRC = CType(dlg, showRC)
+                       listed.AddRange(rc.lbRC.Items.Cast(Of Object).Select(Function(i) rc.lbRC.GetItemText(i)))
+                       rc.lbRC.ClearSelected()
+                       rc.lbRC.SetSelected(index, True)
+                       rc.accept.PerformClick()
+                   End Sub)
+    End Sub
+
     ''' <summary>Types the file name into a save dialog and saves.</summary>
     Protected Sub saveAs(ByVal filePath As String)
         whenDialog(Sub(dlg)
