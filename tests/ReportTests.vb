@@ -151,13 +151,15 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub QuitEndsTheProgram()
+    Public Sub QuitOrClosingTheReportEndsTheProgram()
         makeParts()
-        saveSettings(backslashed(dir), 0, False)
-        assertEnds(startProgram(), Sub()
-                                       pressKeys("Select Directory", "Return")
-                                       pressKeys("swCP3report 1.20", "alt+f", "Up", "Return")
-                                   End Sub)
+        For Each keys As String() In {New String() {"alt+f", "Up", "Return"}, New String() {"alt+F4"}}
+            saveSettings(backslashed(dir), 0, False)
+            assertEnds(startProgram(), Sub()
+                                           pressKeys("Select Directory", "Return")
+                                           pressKeys("swCP3report 1.20", keys)
+                                       End Sub)
+        Next
     End Sub
 
 End Class
