@@ -423,6 +423,11 @@ Public Class gForm
         Try
 
             Dim i As Integer, j As Integer
+            ' The last column marked for export is followed by no comma.
+            Dim lastCol As Integer = -1
+            For i = 0 To gcoll.Count - 1
+                If CInt(ds.Tables("swCP3report").Columns(gcoll.Item(i).MappingName).ExtendedProperties.Item("isPrintColumn")) = -1 Then lastCol = i
+            Next
             'first print the stuff ------------------
 
             For i = 0 To gcoll.Count - 1
@@ -433,7 +438,7 @@ Public Class gForm
                     lineStr = "   `" & Replace(dg.TableStyles("swCP3report").GridColumnStyles(i).MappingName, "`", "``") & "` varchar(100)"
                     columnNames = columnNames & "`" & Replace(dg.TableStyles("swCP3report").GridColumnStyles(i).MappingName, "`", "``") & "`"
 
-                    If i < gcoll.Count - 1 Then
+                    If i < lastCol Then
                         lineStr &= ","
                         columnNames &= ","
                     End If
@@ -455,7 +460,7 @@ Public Class gForm
                         ' 'O''Neil\\A'.
                         lineStr &= "'" & Replace(Replace(CStr(IIf(IsDBNull(viewRows(j).Item(columnName)), "", viewRows(j).Item(columnName))), "\", "\\"), "'", "''") & "'"
 
-                        If i < gcoll.Count - 1 Then lineStr &= ","
+                        If i < lastCol Then lineStr &= ","
                     End If
                 Next
                 lineStr &= ")"

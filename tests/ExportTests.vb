@@ -20,7 +20,7 @@ Public Class ExportTests
                                                   sr.sel.PerformClick()
                                               End Sub)
                                    popMenu(dg, columnHeader(dg, Array.IndexOf(gridColumns(dg), "Material")), "Se&lect Rows...")
-                                   popMenu(dg, columnHeader(dg, Array.IndexOf(gridColumns(dg), "Weight")), "&Don't Export or Print This Column")
+                                   popMenu(dg, columnHeader(dg, Array.IndexOf(gridColumns(dg), "ApprovedBy")), "&Don't Export or Print This Column")
                                    Dim menus() As MenuItem = {report.MenuItem16, report.MenuItem13, report.MenuItem14, report.MenuItem17}
                                    For i As Integer = 0 To 3
                                        saveAs(files(i))
@@ -31,27 +31,28 @@ Public Class ExportTests
 
         ' ~ stands for a double quote.
         Dim csv() As String = File.ReadAllLines(files(0))
-        Assert.Equal(q("~S#~,~Part No~,~Description~,~Rev~,~Material~,~DrawnBy~,~CheckedBy~,~ApprovedBy~,"), csv(0))
+        Assert.Equal(q("~S#~,~Part No~,~Description~,~Rev~,~Material~,~Weight~,~DrawnBy~,~CheckedBy~,"), csv(0))
         Assert.EndsWith(q(",~P-2~,~M8 ~~hex~~ \ bolt~,~~,~bolt's steel~,~~,~~,~~,"), csv(2))
         Assert.Equal({"P-1", "P-2", "P-3", "P-5"}, csv.Skip(1).Select(Function(l) l.Split(","c)(1).Trim(""""c)))
 
         Dim html As String = File.ReadAllText(files(1))
         Assert.Contains("<TD nowrap=true style=background-color:gainsboro align=Left><B>Part No</B></TD>", html)
-        Assert.DoesNotContain("Weight", html)
+        Assert.DoesNotContain("ApprovedBy", html)
         Assert.True(html.IndexOf(">P-1<") < html.IndexOf(">P-2<") And html.IndexOf(">P-3<") < html.IndexOf(">P-5<"))
         Assert.DoesNotContain(">P-4<", html)
 
         Dim sql As String = File.ReadAllText(files(2))
-        Assert.Contains("INSERT INTO `swCP3report` (`serNum`,`PartNo`,`Description`,`Revision`,`Material`,`DrawnBy`,`CheckedBy`,`ApprovedBy`) VALUES ('", sql)
+        Assert.Contains("INSERT INTO `swCP3report` (`serNum`,`PartNo`,`Description`,`Revision`,`Material`,`Weight`,`DrawnBy`,`CheckedBy`) VALUES ('", sql)
         Assert.Contains(q("','P-2','M8 ~hex~ \\ bolt','','bolt''s steel','','',''),('"), sql)
+        Assert.Contains("   `CheckedBy` varchar(100)" & vbLf & ") TYPE=MyISAM;", sql.Replace(vbCrLf, vbLf))
         Assert.True(sql.IndexOf("'P-1'") < sql.IndexOf("'P-2'") And sql.IndexOf("'P-3'") < sql.IndexOf("'P-5'"))
-        Assert.DoesNotContain("Weight", sql)
+        Assert.DoesNotContain("ApprovedBy", sql)
         Assert.EndsWith("','P-5','Bracket','','Steel','','','');", sql.TrimEnd())
 
         Dim xml As New Xml.XmlDocument
         xml.Load(files(3))
         Assert.Equal({"P-1", "P-2", "P-3", "P-5"}, xml.SelectNodes("//swCP3report/PartNo").Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText))
-        Assert.Equal(0, xml.SelectNodes("//Weight|//Finish|//dirPath").Count)
+        Assert.Equal(0, xml.SelectNodes("//ApprovedBy|//Finish|//dirPath").Count)
     End Sub
 
 End Class
