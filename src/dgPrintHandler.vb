@@ -436,10 +436,11 @@ Public Class dgPrintHandler
 
 
             'check if more pages in column
-            isMorePagesInColumn = (j < gsc.Count - 1)
+            ' j and i stop at the first column and row that did not fit, or one past the last.
+            isMorePagesInColumn = (j <= gsc.Count - 1)
 
             'check if more pages in row
-            isMorePagesInRow = (i < UBound(drFiltered))
+            isMorePagesInRow = (i <= UBound(drFiltered))
 
             ' The document keeps calling this handler while either direction has more to print.
             ev.HasMorePages = isMorePagesInColumn Or isMorePagesInRow

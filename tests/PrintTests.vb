@@ -15,7 +15,7 @@ Public Class PrintTests
 
     <Fact>
     Public Sub TheReportIsPrintedAcrossNumberedPagesAndSections()
-        For i As Integer = 1 To 60
+        For i As Integer = 1 To 41
             makePart(Path.Combine(dir, "part" & i.ToString("00") & ".sldprt"), "PartNo=P-" & i.ToString("00"), "Description=" & New String("x"c, 120) & i, "Finish=Painted", "ApprovedBy=RT")
         Next
         Dim pdfDir As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
@@ -41,7 +41,7 @@ Public Class PrintTests
                                               End Sub)
                                    report.MenuItem6.PerformClick()
                                    checkDialogs()
-                                   ' 60 rows and three sections of columns: the last page is 2-3.
+                                   ' 41 rows, of which 40 fit a printed page, and three sections of columns.
                                    Assert.Equal(2, privateField(privateField(report, "aPrintObj"), "pageNum"))
                                    Assert.Equal(3, privateField(privateField(report, "aPrintObj"), "pageSec"))
                                    report.MenuItem7.PerformClick()
