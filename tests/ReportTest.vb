@@ -85,13 +85,16 @@ Public MustInherit Class ReportTest
         Next
     End Sub
 
-    ''' <summary>Answers the next window that opens, once it shows.</summary>
-    Protected Sub whenDialog(ByVal answer As Action(Of Form))
+    ''' <summary>
+    ''' Answers the next window that opens, of dialogType if one is named, once it shows. A report
+    ''' window shows the windows it owns, such as the CAD program's, again with it.
+    ''' </summary>
+    Protected Sub whenDialog(ByVal answer As Action(Of Form), Optional ByVal dialogType As Type = Nothing)
         Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible))
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                   If f.Visible And Not before.Contains(f) Then
+                                   If f.Visible And Not before.Contains(f) And (dialogType Is Nothing OrElse dialogType.IsInstanceOfType(f)) Then
                                        t.Stop()
                                        Try
                                            answer(f)
@@ -148,7 +151,7 @@ Public MustInherit Class ReportTest
                        Finally
                            f.Hide()
                        End Try
-                   End Sub)
+                   End Sub, GetType(gForm))
         sel.go.PerformClick()
         checkDialogs()
         Return sel

@@ -137,7 +137,7 @@ Public Class ReportTests
                        second = CType(again, gForm)
                        files = shownRows("fileName")
                        again.Hide()
-                   End Sub)
+                   End Sub, GetType(gForm))
         sel.go.PerformClick()
         checkDialogs()
         Assert.Same(first, second)

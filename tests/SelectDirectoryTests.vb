@@ -70,7 +70,7 @@ Public Class SelectDirectoryTests
         whenDialog(Sub(report)
                        files = shownRows(main.FILENAME)
                        report.Hide()
-                   End Sub)
+                   End Sub, GetType(gForm))
         sel.go.PerformClick()
 
         Assert.Equal({"inner.sldprt"}, files)
