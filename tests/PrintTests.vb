@@ -3,15 +3,24 @@ Public Class PrintTests
     Inherits ReportTest
 
     Private Shared Sub clickButton(ByVal window As Control, ByVal text As String)
-        Dim found As Button = window.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = text)
-        If found IsNot Nothing Then
-            found.PerformClick()
-        Else
-            For Each child As Control In window.Controls
-                clickButton(child, text)
+        Dim buttons As New List(Of Button)
+        Dim controls As New Queue(Of Control)({window})
+        While controls.Count > 0
+            Dim c As Control = controls.Dequeue()
+            If TypeOf c Is Button Then buttons.Add(CType(c, Button))
+            For Each child As Control In c.Controls
+                controls.Enqueue(child)
             Next
-        End If
+        End While
+        buttons.First(Function(b) b.Text = text).PerformClick()
     End Sub
+
+    Private Shared Function output(ByVal program As String, ByVal args As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo(program, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim text As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return text
+    End Function
 
     <Fact>
     Public Sub TheReportIsPrintedAcrossNumberedPagesAndSections()
@@ -20,7 +29,7 @@ Public Class PrintTests
         Next
         Dim pdfDir As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
         Directory.CreateDirectory(pdfDir)
-        Dim printedBefore As Integer = Directory.GetFiles(pdfDir).Length
+        Dim printedBefore() As String = Directory.GetFiles(pdfDir)
         Dim setupTitle As String = Nothing
         Dim preview As PrintPreviewDialog = Nothing
 
@@ -32,11 +41,14 @@ Public Class PrintTests
                                    report.MenuItem9.PerformClick()
                                    checkDialogs()
 
+                                   ' The preview draws, and so counts, its pages when it is first painted.
+                                   Dim drawn As Boolean = False
+                                   AddHandler CType(privateField(privateField(report, "aPrintObj"), "_myDocumentToPrint"), Drawing.Printing.PrintDocument).EndPrint, Sub() drawn = True
                                    whenDialog(Sub(setup)
                                                   whenDialog(Sub(shown)
                                                                  preview = CType(shown, PrintPreviewDialog)
                                                                  shown.Close()
-                                                             End Sub)
+                                                             End Sub, GetType(PrintPreviewDialog), Function() drawn)
                                                   clickButton(setup, "OK")
                                               End Sub)
                                    report.MenuItem6.PerformClick()
@@ -49,17 +61,16 @@ Public Class PrintTests
 
         Assert.Equal("Page Setup", setupTitle)
         Assert.NotNull(preview.Document)
-        Dim waited As Integer = 0
-        While Directory.GetFiles(pdfDir).Length = printedBefore And waited < 60
-            Threading.Thread.Sleep(1000)
-            waited += 1
+        ' The PDF is whole once the printer has no job left.
+        Dim pdf As String = Nothing
+        Dim waited As Stopwatch = Stopwatch.StartNew
+        While (pdf Is Nothing OrElse output("lpstat", "-o PDF") <> "") And waited.Elapsed.TotalSeconds < 60
+            Threading.Thread.Sleep(200)
+            pdf = Directory.GetFiles(pdfDir).Except(printedBefore).FirstOrDefault
         End While
-        Assert.True(Directory.GetFiles(pdfDir).Length > printedBefore)
-        Dim pdf As String = Directory.GetFiles(pdfDir).OrderBy(Function(f) File.GetLastWriteTime(f)).Last
-        Dim pdfinfo As Process = Process.Start(New ProcessStartInfo("pdfinfo", """" & pdf & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Assert.Matches("Pages: +6\n", pdfinfo.StandardOutput.ReadToEnd())
-        Dim pdftotext As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim text As String = pdftotext.StandardOutput.ReadToEnd()
+        Assert.NotNull(pdf)
+        Assert.Matches("Pages: +6\n", output("pdfinfo", """" & pdf & """"))
+        Dim text As String = output("pdftotext", """" & pdf & """ -")
         Assert.Contains("Parts List", text)
         Assert.DoesNotContain("Painted", text)
     End Sub

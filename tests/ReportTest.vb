@@ -14,6 +14,8 @@ Public MustInherit Class ReportTest
 
     Protected ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "swCP3test-" & System.Guid.NewGuid.ToString("N"))
     Private ReadOnly timers As New List(Of Timer)
+    Private ReadOnly waiting As New List(Of Func(Of Form, Boolean))
+    Private guard As Timer
     Private failure As Exception
 
     Protected Sub New()
@@ -86,28 +88,49 @@ Public MustInherit Class ReportTest
     End Sub
 
     ''' <summary>
-    ''' Answers the next window that opens, of dialogType if one is named, once it shows. A report
-    ''' window shows the windows it owns, such as the CAD program's, again with it.
+    ''' Answers the next window that opens, of dialogType if one is named, once it shows and ready,
+    ''' if given, says that what the answer checks is there (within a minute). A report window shows
+    ''' the windows it owns, such as the CAD program's, again with it.
     ''' </summary>
-    Protected Sub whenDialog(ByVal answer As Action(Of Form), Optional ByVal dialogType As Type = Nothing)
+    Protected Sub whenDialog(ByVal answer As Action(Of Form), Optional ByVal dialogType As Type = Nothing, Optional ByVal ready As Func(Of Boolean) = Nothing)
         Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible))
+        Dim takes As Func(Of Form, Boolean) = Function(f) f.Visible And Not before.Contains(f) And (dialogType Is Nothing OrElse dialogType.IsInstanceOfType(f))
+        Dim shownFor As Stopwatch = Nothing
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                   If f.Visible And Not before.Contains(f) And (dialogType Is Nothing OrElse dialogType.IsInstanceOfType(f)) Then
-                                       t.Stop()
-                                       Try
-                                           answer(f)
-                                       Catch ex As Exception
-                                           If failure Is Nothing Then failure = ex
-                                           f.Hide()
-                                       End Try
-                                       Exit For
-                                   End If
-                               Next
+                               Dim f As Form = Application.OpenForms.Cast(Of Form).ToList.FirstOrDefault(takes)
+                               If f Is Nothing Then Return
+                               If shownFor Is Nothing Then shownFor = Stopwatch.StartNew
+                               If ready IsNot Nothing AndAlso Not ready() AndAlso shownFor.Elapsed.TotalSeconds < 60 Then Return
+                               t.Stop()
+                               waiting.Remove(takes)
+                               Try
+                                   If ready IsNot Nothing AndAlso Not ready() Then Throw New TimeoutException("The window " & f.Text & " was not ready within a minute.")
+                                   answer(f)
+                               Catch ex As Exception
+                                   If failure Is Nothing Then failure = ex
+                                   f.Hide()
+                               End Try
                            End Sub
+        waiting.Add(takes)
         timers.Add(t)
         t.Start()
+        If guard Is Nothing Then
+            guard = New Timer With {.Interval = 50}
+            AddHandler guard.Tick, AddressOf closeUnexpected
+            timers.Add(guard)
+            guard.Start()
+        End If
+    End Sub
+
+    ''' <summary>A message box that no answer waits for fails the test with its text, and is closed.</summary>
+    Private Sub closeUnexpected(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+            If f.Visible And f.GetType().Name = "MessageBoxForm" And Not waiting.Any(Function(takes) takes(f)) Then
+                If failure Is Nothing Then failure = New Exception("Unexpected window " & f.Text & ": " & messageText(f))
+                f.Close()
+            End If
+        Next
     End Sub
 
     ''' <summary>The text of a message box.</summary>
