@@ -16,6 +16,7 @@ Public MustInherit Class ReportTest
     Private ReadOnly timers As New List(Of Timer)
     Private ReadOnly waiting As New List(Of Func(Of Form, Boolean))
     Private guard As Timer
+    Private Shared testWindows() As String
     Private failure As Exception
 
     Protected Sub New()
@@ -88,9 +89,10 @@ Public MustInherit Class ReportTest
     End Sub
 
     ''' <summary>
-    ''' Answers the next window that opens, of dialogType if one is named, once it shows and ready,
-    ''' if given, says that what the answer checks is there (within a minute). A report window shows
-    ''' the windows it owns, such as the CAD program's, again with it.
+    ''' Answers the next window that opens, of dialogType if one is named, once it is the active
+    ''' window (Mono ignores closing a modal window before that) and ready, if given, says that what
+    ''' the answer checks is there, within a minute. A report window shows the windows it owns, such
+    ''' as the CAD program's, again with it.
     ''' </summary>
     Protected Sub whenDialog(ByVal answer As Action(Of Form), Optional ByVal dialogType As Type = Nothing, Optional ByVal ready As Func(Of Boolean) = Nothing)
         Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible))
@@ -101,11 +103,12 @@ Public MustInherit Class ReportTest
                                Dim f As Form = Application.OpenForms.Cast(Of Form).ToList.FirstOrDefault(takes)
                                If f Is Nothing Then Return
                                If shownFor Is Nothing Then shownFor = Stopwatch.StartNew
-                               If ready IsNot Nothing AndAlso Not ready() AndAlso shownFor.Elapsed.TotalSeconds < 60 Then Return
+                               Dim isReady As Boolean = Form.ActiveForm Is f AndAlso (ready Is Nothing OrElse ready())
+                               If Not isReady And shownFor.Elapsed.TotalSeconds < 60 Then Return
                                t.Stop()
                                waiting.Remove(takes)
                                Try
-                                   If ready IsNot Nothing AndAlso Not ready() Then Throw New TimeoutException("The window " & f.Text & " was not ready within a minute.")
+                                   If Not isReady Then Throw New TimeoutException("The window " & f.Text & " was not active and ready within a minute.")
                                    answer(f)
                                Catch ex As Exception
                                    If failure Is Nothing Then failure = ex
@@ -183,21 +186,31 @@ Public MustInherit Class ReportTest
     ''' <summary>Starts the program in a process of its own, as the README does: its End stops the process.</summary>
     Protected Shared Function startProgram() As Process
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "swCP3report.exe")
+        ' Windows of this test process can stay on the display after they are hidden.
+        testWindows = visibleWindows(".")
         Return Process.Start(New ProcessStartInfo("mono", """" & exe & """") With {.WorkingDirectory = Path.GetDirectoryName(exe), .UseShellExecute = False})
     End Function
 
-    ''' <summary>Types the keys, one after another, into the window whose title matches, once it shows.</summary>
+    ''' <summary>Types the keys into the program's window whose title matches, once it shows (within 30 seconds).</summary>
     Protected Shared Sub pressKeys(ByVal title As String, ParamArray keys() As String)
-        Dim search As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool search --sync --onlyvisible --name """ & title & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim window As String = search.StandardOutput.ReadLine()
-        search.WaitForExit()
+        Dim window As String = Nothing
+        Dim waited As Stopwatch = Stopwatch.StartNew
+        While window Is Nothing And waited.Elapsed.TotalSeconds < 30
+            window = visibleWindows(title).Except(testWindows).FirstOrDefault
+            If window Is Nothing Then Threading.Thread.Sleep(100)
+        End While
         Assert.NotNull(window)
-        Process.Start("xdotool", "windowactivate --sync " & window).WaitForExit()
-        For Each key As String In keys
-            Threading.Thread.Sleep(1000)
-            Process.Start("xdotool", "key " & key).WaitForExit()
-        Next
+        ' The window takes the keys in order once it is active.
+        Process.Start("xdotool", "windowactivate --sync " & window & " key " & String.Join(" ", keys)).WaitForExit()
     End Sub
+
+    ''' <summary>The windows on the display whose title matches; a search that meets a window going finds none.</summary>
+    Private Shared Function visibleWindows(ByVal title As String) As String()
+        Dim search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name """ & title & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Dim found() As String = search.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        search.WaitForExit()
+        Return found
+    End Function
 
     ''' <summary>Runs the steps on a program started by startProgram, and checks that it ended.</summary>
     Protected Shared Sub assertEnds(ByVal program As Process, ByVal steps As Action)
@@ -226,12 +239,16 @@ Public MustInherit Class ReportTest
         Dim popup As ContextMenu = CType(privateField(dg, "mnuMyDG"), ContextMenu)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
+                               ' Mono's menu loop runs while the menu's window shows: it is closed once it does.
+                               Dim shown As Control = CType(GetType(Menu).GetField("Wnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(popup), Control)
+                               If shown Is Nothing OrElse Not shown.Visible Then Return
                                t.Dispose()
                                popup.GetType().GetMethod("Hide", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(popup, Nothing)
                                If click IsNot Nothing Then popup.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = click).PerformClick()
                            End Sub
         t.Start()
         mouse(dg, "OnMouseDown", MouseButtons.Right, pos)
+        t.Dispose()
         Return popup.MenuItems
     End Function
 
