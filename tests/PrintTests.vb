@@ -15,13 +15,6 @@ Public Class PrintTests
         buttons.First(Function(b) b.Text = text).PerformClick()
     End Sub
 
-    Private Shared Function output(ByVal program As String, ByVal args As String) As String
-        Dim p As Process = Process.Start(New ProcessStartInfo(program, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim text As String = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        Return text
-    End Function
-
     <Fact>
     Public Sub TheReportIsPrintedAcrossNumberedPagesAndSections()
         For i As Integer = 1 To 41
@@ -43,7 +36,8 @@ Public Class PrintTests
 
                                    ' The preview draws, and so counts, its pages when it is first painted.
                                    Dim drawn As Boolean = False
-                                   AddHandler CType(privateField(privateField(report, "aPrintObj"), "_myDocumentToPrint"), Drawing.Printing.PrintDocument).EndPrint, Sub() drawn = True
+                                   Dim printer As Object = privateField(report, "aPrintObj")
+                                   AddHandler CType(privateField(printer, "_myDocumentToPrint"), Drawing.Printing.PrintDocument).EndPrint, Sub() drawn = True
                                    whenDialog(Sub(setup)
                                                   whenDialog(Sub(shown)
                                                                  preview = CType(shown, PrintPreviewDialog)
@@ -54,8 +48,8 @@ Public Class PrintTests
                                    report.MenuItem6.PerformClick()
                                    checkDialogs()
                                    ' 41 rows, of which 40 fit a printed page, and three sections of columns.
-                                   Assert.Equal(2, privateField(privateField(report, "aPrintObj"), "pageNum"))
-                                   Assert.Equal(3, privateField(privateField(report, "aPrintObj"), "pageSec"))
+                                   Assert.Equal(2, privateField(printer, "pageNum"))
+                                   Assert.Equal(3, privateField(printer, "pageSec"))
                                    report.MenuItem7.PerformClick()
                                End Sub)
 

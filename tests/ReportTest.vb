@@ -206,10 +206,15 @@ Public MustInherit Class ReportTest
 
     ''' <summary>The windows on the display whose title matches; a search that meets a window going finds none.</summary>
     Private Shared Function visibleWindows(ByVal title As String) As String()
-        Dim search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name """ & title & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Dim found() As String = search.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
-        search.WaitForExit()
-        Return found
+        Return output("xdotool", "search --onlyvisible --name """ & title & """").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    ''' <summary>What the program prints when run with the arguments.</summary>
+    Protected Shared Function output(ByVal program As String, ByVal args As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo(program, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim text As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return text
     End Function
 
     ''' <summary>Runs the steps on a program started by startProgram, and checks that it ended.</summary>
