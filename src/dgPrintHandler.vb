@@ -178,8 +178,7 @@ Public Class dgPrintHandler
                 Exit Sub
             End If
 
-            ' Same reset as in PrintPreview. Without it, a second print would continue from where
-            ' the last one stopped.
+            ' Same reset as in PrintPreview; resetPages does it again when the print job begins.
             iStartColumnInPage = 0
             iStartRowInPage = 0
             pageNum = 1
@@ -403,7 +402,7 @@ Public Class dgPrintHandler
                     ' is not drawn, and j keeps its index so the next section starts with it.
                     printColWidthStartX += textSize.Width
 
-                    If printColWidthStartX > boundsWidth Then Exit For
+                    If printColWidthStartX > marginRight Then Exit For
 
                     ev.Graphics.DrawString(gsc.Item(j).HeaderText, txtFont, txtBrush, cellTextRect, printTxtFormat)
                     ' A vertical rule at the right edge of this heading.
@@ -480,6 +479,8 @@ Public Class dgPrintHandler
                 iStartColumnInPage = j
                 iStartRowInPage = i
             End If
+            drawPen.Dispose()
+            printTxtFormat.Dispose()
 
         Catch ex As Exception
             ' Errors are shown instead of being rethrown from the print handler.
@@ -489,6 +490,14 @@ Public Class dgPrintHandler
 
     End Sub
 
+    ' Every print job, also one started from the preview window's print button, starts at the
+    ' first row, first column and page 1-1.
+    Private Sub resetPages(ByVal Sender As Object, ByVal ev As PrintEventArgs) Handles myDocumentToPrint.BeginPrint
+        iStartColumnInPage = 0
+        iStartRowInPage = 0
+        pageNum = 1
+        pageSec = 1
+    End Sub
 
 #End Region
 

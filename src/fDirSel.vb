@@ -57,7 +57,7 @@ Public Class fDirSel
             recurseDir.Checked = False
             frameSel.SelectedIndex = 0
             dirSel.Path = "c:\"
-            drvSel.ValueMember = "C:"
+            drvSel.SelectedIndex = drvSel.FindString("C:")
 
         End Try
 

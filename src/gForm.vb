@@ -365,7 +365,8 @@ Public Class gForm
                     For i = 0 To gcoll.Count - 1
                         columnName = dg.TableStyles("swCP3report").GridColumnStyles(i).MappingName
                         If CInt(ds.Tables("swCP3report").Columns(columnName).ExtendedProperties.Item("isPrintColumn")) = -1 Then
-                            row_str &= "<TD nowrap=true " & align(i) & ">" & IIf(IsDBNull(viewRows(j).Item(columnName)), "", viewRows(j).Item(columnName)) & "</TD>"
+                            ' Values are HTML-encoded, so a value such as <b>&c shows as typed.
+                            row_str &= "<TD nowrap=true " & align(i) & ">" & System.Net.WebUtility.HtmlEncode(CStr(IIf(IsDBNull(viewRows(j).Item(columnName)), "", viewRows(j).Item(columnName)))) & "</TD>"
                         End If
                     Next
                     .WriteLine(row_str & "</TR>")
@@ -448,8 +449,9 @@ Public Class gForm
 
             oStream.WriteLine(") TYPE=MyISAM;")
 
-            oStream.Write("INSERT INTO `swCP3report` (" & columnNames & ") VALUES ")
             Dim viewRows() As DataRow = getFilteredSortedRows()
+            ' With no rows to export, no INSERT statement is written.
+            If UBound(viewRows) >= 0 Then oStream.Write("INSERT INTO `swCP3report` (" & columnNames & ") VALUES ")
             For j = LBound(viewRows) To UBound(viewRows)
                 lineStr = "("
                 For i = 0 To gcoll.Count - 1
@@ -469,7 +471,7 @@ Public Class gForm
                 If j < UBound(viewRows) Then lineStr &= ","
                 oStream.Write(lineStr)
             Next
-            oStream.WriteLine(";")
+            If UBound(viewRows) >= 0 Then oStream.WriteLine(";")
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
@@ -520,6 +522,7 @@ Public Class gForm
             ' IgnoreSchema writes only the data, with no inline XSD.
             ds1.WriteXml(oXMLDlg.FileName, XmlWriteMode.IgnoreSchema)
         Catch ex As Exception
+            MsgBox(ex.Message)
             If Not oXMLDlg Is Nothing Then oXMLDlg.Dispose()
             If Not ds1 Is Nothing Then ds1.Dispose()
         End Try

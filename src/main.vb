@@ -346,7 +346,7 @@ Partial Module main
 
     ''' <summary>
     ''' alFiles must already exist. Results are appended, never cleared, and a file matched by two
-    ''' patterns is added twice.
+    ''' patterns is added once.
     ''' </summary>
     Public Sub getFiles(ByVal startDir As String, ByRef isRecurse As Boolean, ByRef patternList As ArrayList)
         Dim fileName As Object
@@ -358,7 +358,7 @@ Partial Module main
                 tmpArr = System.IO.Directory.GetFiles(startDir, CStr(fileName))
                 For i = 0 To tmpArr.Length - 1
                     ' Any path containing "~$" anywhere, including in a folder name, is skipped.
-                    If InStr(1, tmpArr(i), "~$") <= 0 Then
+                    If InStr(1, tmpArr(i), "~$") <= 0 And Not alFiles.Contains(tmpArr(i)) Then
                         alFiles.Add(tmpArr(i))
                     End If
                 Next
@@ -429,9 +429,11 @@ nextIncrement:
         Try
             regKey = Registry.ClassesRoot.OpenSubKey("swCP3.swAddIn\\Clsid", False)
             path0 = CStr(regKey.GetValue("", ""))
+            regKey.Close()
 
             regKey = Registry.ClassesRoot.OpenSubKey("CLSID\\" & path0 & "\\InprocServer32")
             path1 = CStr(regKey.GetValue("", ""))
+            regKey.Close()
             ' The folder keeps its trailing backslash, e.g. "C:\a\b\x.dll" gives "C:\a\b\".
             path0 = Left(path1, InStrRev(path1, "\"))
 

@@ -38,6 +38,8 @@ Public Class showRC
             Dim row As DataRow = dtErasedColumns.NewRow
             While i >= 0
                 row = dtErasedColumns.Rows(arSelected(i))
+                ' The column shown again takes part in binding and XML export again.
+                ds.Tables("swCP3report").Columns(CStr(row("colName"))).ColumnMapping = MappingType.Element
                 dtErasedColumns.Rows.Remove(row)
                 i = i - 1
             End While

@@ -40,9 +40,13 @@ Public Class ColumnMenuTests
                                    checkDialogs()
                                    Assert.Equal({"Part No", "Description"}, listed)
                                    Assert.Equal(all.Except({"Description"}), gridColumns(dg))
+                                   ' A column shown again is bound and exported again.
+                                   Dim mapping As Func(Of String, MappingType) = Function(c) main.ds.Tables("swCP3report").Columns(c).ColumnMapping
+                                   Assert.Equal({MappingType.Element, MappingType.Hidden}, {mapping("PartNo"), mapping("Description")})
 
                                    popMenu(dg, columnHeader(dg, 0), "Show &All Columns")
                                    Assert.Equal(all, gridColumns(dg))
+                                   Assert.Equal(MappingType.Element, mapping("Description"))
                                    Assert.Equal(0, main.dtErasedColumns.Rows.Count)
                                End Sub)
     End Sub

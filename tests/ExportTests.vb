@@ -9,7 +9,9 @@ Public Class ExportTests
     <Fact>
     Public Sub ExportsWriteTheRowsAsFilteredAndSortedAndOnlyTheColumnsMarkedForExport()
         makeFiveParts()
-        Dim files As String() = {"r.csv", "r.html", "r.sql", "r.xml"}.Select(Function(f) Path.Combine(dir, f)).ToArray
+        makePart(Path.Combine(dir, "e.sldprt"), "PartNo=P-1", "Material=Aluminium", "Description=Frame", "Finish=F4", "Revision=<A&B>")
+        Dim files As String() = {"r.csv", "r.html", "r.sql", "r.xml", "none.sql"}.Select(Function(f) Path.Combine(dir, f)).ToArray
+        Dim message As String = Nothing
         openReport(dir, False, Sub(report)
                                    Dim dg As myDataGrid.myDataGrid = report.dg
                                    popMenu(dg, columnHeader(dg, 2), "S&ort Ascending")
@@ -27,6 +29,20 @@ Public Class ExportTests
                                        menus(i).PerformClick()
                                        checkDialogs()
                                    Next
+
+                                   ' A file that cannot be written is reported.
+                                   saveAs(Path.Combine(dir, "missing", "r.xml"))
+                                   whenDialog(Sub(box)
+                                                  message = messageText(box)
+                                                  box.Close()
+                                              End Sub, GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBoxForm"))
+                                   report.MenuItem17.PerformClick()
+                                   checkDialogs()
+                                   ' With no rows shown, the SQL script has no INSERT statement.
+                                   main.dv.RowFilter = "PartNo = 'none'"
+                                   saveAs(files(4))
+                                   report.MenuItem14.PerformClick()
+                                   checkDialogs()
                                End Sub)
 
         ' ~ stands for a double quote.
@@ -40,6 +56,7 @@ Public Class ExportTests
         Assert.DoesNotContain("ApprovedBy", html)
         Assert.True(html.IndexOf(">P-1<") < html.IndexOf(">P-2<") And html.IndexOf(">P-3<") < html.IndexOf(">P-5<"))
         Assert.DoesNotContain(">P-4<", html)
+        Assert.Contains(">&lt;A&amp;B&gt;<", html)
 
         Dim sql As String = File.ReadAllText(files(2))
         Assert.Contains("INSERT INTO `swCP3report` (`serNum`,`PartNo`,`Description`,`Revision`,`Material`,`Weight`,`DrawnBy`,`CheckedBy`) VALUES ('", sql)
@@ -53,6 +70,8 @@ Public Class ExportTests
         xml.Load(files(3))
         Assert.Equal({"P-1", "P-2", "P-3", "P-5"}, xml.SelectNodes("//swCP3report/PartNo").Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText))
         Assert.Equal(0, xml.SelectNodes("//ApprovedBy|//Finish|//dirPath").Count)
+        Assert.Contains("missing", message)
+        Assert.EndsWith(") TYPE=MyISAM;", File.ReadAllText(files(4)).TrimEnd())
     End Sub
 
 End Class

@@ -29,21 +29,84 @@ Public Class GridTests
                                    mouse(report.dg, "OnMouseDown", MouseButtons.Left, columnHeader(report.dg, 0))
                                    mouse(report.dg, "OnMouseUp", MouseButtons.Left, columnHeader(report.dg, 2))
                                    Assert.Equal({"fileName", "PartNo", "serNum", "Description"}, gridColumns(report.dg).Take(4))
+
+                                   ' A press on a cell, released over a header, moves nothing.
+                                   Dim inCell As Drawing.Point = report.dg.GetCellBounds(1, 3).Location + New Drawing.Size(2, 2)
+                                   mouse(report.dg, "OnMouseMove", MouseButtons.None, inCell)
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, inCell)
+                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, columnHeader(report.dg, 0))
+                                   Assert.Equal({"fileName", "PartNo", "serNum", "Description"}, gridColumns(report.dg).Take(4))
                                End Sub)
     End Sub
+
+    ''' <summary>Sorts by file name so that the first row shown is not the table's first row.</summary>
+    Private Shared Sub sortOutOfTableOrder(ByVal dg As myDataGrid.myDataGrid)
+        popMenu(dg, columnHeader(dg, 1), "Sort Des&cending")
+        If shownRows("fileName")(0) = CStr(myDataGrid.myDataGrid._dt.Rows(0)("fileName")) Then popMenu(dg, columnHeader(dg, 1), "S&ort Ascending")
+    End Sub
+
+    ''' <summary>A point in the row header or, with column 0 or more, in a cell of the row; row 5 is the empty new-record row.</summary>
+    Private Shared Function inRow(ByVal dg As DataGrid, ByVal row As Integer, Optional ByVal column As Integer = -1) As Drawing.Point
+        Dim cell As Drawing.Rectangle = dg.GetCellBounds(Math.Min(row, 4), Math.Max(column, 0))
+        Return New Drawing.Point(If(column < 0, cell.X - 5, cell.X + 2), cell.Y + cell.Height \ 2 + (row - Math.Min(row, 4)) * cell.Height)
+    End Function
 
     <Fact>
     Public Sub HoveringACellShowsTheRowsFileName()
         makeFiveParts()
         openReport(dir, False, Sub(report)
-                                   Dim cell As Drawing.Rectangle = report.dg.GetCellBounds(2, 3)
-                                   Dim inCell As New Drawing.Point(cell.X + 2, cell.Y + 2)
-                                   ' A click first ends any earlier right-click, whose release went to its menu.
-                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, inCell)
-                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, inCell)
-                                   mouse(report.dg, "OnMouseMove", MouseButtons.None, inCell)
                                    Dim tip As ToolTip = CType(privateField(report.dg, "toolTip1"), ToolTip)
-                                   Assert.Equal(shownRows("fileName")(2), tip.GetToolTip(report.dg))
+                                   For Each row As Integer In {2, 5, 0}
+                                       ' Last, the rows are sorted.
+                                       If row = 0 Then sortOutOfTableOrder(report.dg)
+                                       ' A click first ends any earlier right-click, whose release went to its menu.
+                                       mouse(report.dg, "OnMouseDown", MouseButtons.Left, inRow(report.dg, row, 3))
+                                       mouse(report.dg, "OnMouseUp", MouseButtons.Left, inRow(report.dg, row, 3))
+                                       mouse(report.dg, "OnMouseMove", MouseButtons.None, inRow(report.dg, row, 3))
+                                       ' The empty new-record row has no file name.
+                                       Assert.Equal(If(row = 5, "", shownRows("fileName")(row)), tip.GetToolTip(report.dg))
+                                   Next
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheEmptyNewRecordRowHasNoRowMenuAndIsNotMoved()
+        makeFiveParts()
+        openReport(dir, False, Sub(report)
+                                   Dim before() As String = shownRows("fileName")
+                                   Dim menu As ContextMenu = CType(privateField(report.dg, "mnuMyDG"), ContextMenu)
+                                   menu.MenuItems.Clear()
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Right, inRow(report.dg, 5))
+                                   Assert.Equal(0, menu.MenuItems.Count)
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, inRow(report.dg, 5))
+                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, inRow(report.dg, 1))
+                                   Assert.Equal(before, shownRows("fileName"))
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ALockedRowIsDrawnAndKeptLockedWhereASortShowsIt()
+        makeFiveParts()
+        openReport(dir, False, Sub(report)
+                                   Dim dg As myDataGrid.myDataGrid = report.dg
+                                   Dim style As DataGridTextBoxColumn = CType(dg.TableStyles("swCP3report").GridColumnStyles("PartNo"), DataGridTextBoxColumn)
+                                   Dim locked As String = shownRows("fileName")(0)
+                                   Dim lockedPath As String = shownRows("dirPath")(0)
+                                   popMenu(dg, rowHeader(dg, 0), "Open in SolidWorks")
+                                   sortOutOfTableOrder(dg)
+                                   Dim paint As Reflection.MethodInfo = GetType(DataGridTextBoxColumn).GetMethod("Paint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {GetType(Drawing.Graphics), GetType(Drawing.Rectangle), GetType(CurrencyManager), GetType(Integer), GetType(Drawing.Brush), GetType(Drawing.Brush), GetType(Boolean)}, Nothing)
+                                   For row As Integer = 0 To 4
+                                       Dim isLocked As Boolean = shownRows("fileName")(row) = locked
+                                       Using cell As New Drawing.Bitmap(20, 10), g As Drawing.Graphics = Drawing.Graphics.FromImage(cell)
+                                           paint.Invoke(style, New Object() {g, New Drawing.Rectangle(0, 0, 20, 10), dg.BindingContext(dg.DataSource, dg.DataMember), row, Drawing.Brushes.White, Drawing.Brushes.Black, False})
+                                           ' A locked row is drawn on grey.
+                                           Assert.Equal(If(isLocked, Drawing.Color.LightGray, Drawing.Color.White).ToArgb, cell.GetPixel(1, 1).ToArgb)
+                                       End Using
+                                       dg.BeginEdit(style, row)
+                                       Assert.Equal(Not isLocked, style.TextBox.Visible)
+                                       dg.EndEdit(style, row, True)
+                                   Next
+                                   Call New LanroLio.LanroLioClass().CloseDoc(lockedPath)
                                End Sub)
     End Sub
 

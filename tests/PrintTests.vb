@@ -37,7 +37,8 @@ Public Class PrintTests
                                    ' The preview draws, and so counts, its pages when it is first painted.
                                    Dim drawn As Boolean = False
                                    Dim printer As Object = privateField(report, "aPrintObj")
-                                   AddHandler CType(privateField(printer, "_myDocumentToPrint"), Drawing.Printing.PrintDocument).EndPrint, Sub() drawn = True
+                                   Dim document As Drawing.Printing.PrintDocument = CType(privateField(printer, "_myDocumentToPrint"), Drawing.Printing.PrintDocument)
+                                   AddHandler document.EndPrint, Sub() drawn = True
                                    whenDialog(Sub(setup)
                                                   whenDialog(Sub(shown)
                                                                  preview = CType(shown, PrintPreviewDialog)
@@ -47,9 +48,15 @@ Public Class PrintTests
                                               End Sub)
                                    report.MenuItem6.PerformClick()
                                    checkDialogs()
-                                   ' 41 rows, of which 40 fit a printed page, and three sections of columns.
+                                   ' 41 rows, of which 40 fit a printed page, and two sections of columns.
                                    Assert.Equal(2, privateField(printer, "pageNum"))
-                                   Assert.Equal(3, privateField(printer, "pageSec"))
+                                   Assert.Equal(2, privateField(printer, "pageSec"))
+                                   ' The preview window's print button prints the document again, from page 1-1.
+                                   Dim controller As Drawing.Printing.PrintController = document.PrintController
+                                   document.PrintController = New Drawing.Printing.PreviewPrintController
+                                   document.Print()
+                                   Assert.Equal(4, CType(document.PrintController, Drawing.Printing.PreviewPrintController).GetPreviewPageInfo.Length)
+                                   document.PrintController = controller
                                    report.MenuItem7.PerformClick()
                                End Sub)
 
@@ -63,7 +70,7 @@ Public Class PrintTests
             pdf = Directory.GetFiles(pdfDir).Except(printedBefore).FirstOrDefault
         End While
         Assert.NotNull(pdf)
-        Assert.Matches("Pages: +6\n", output("pdfinfo", """" & pdf & """"))
+        Assert.Matches("Pages: +4\n", output("pdfinfo", """" & pdf & """"))
         Dim text As String = output("pdftotext", """" & pdf & """ -")
         Assert.Contains("Parts List", text)
         Assert.DoesNotContain("Painted", text)

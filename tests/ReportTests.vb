@@ -40,6 +40,20 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub AFileThatTwoPatternsMatchIsLoadedOnce()
+        makeParts()
+        saveSettings(backslashed(dir), 0, True)
+        Using sel As New fDirSel
+            main.selFrame = "Parts"
+            main.createDS()
+            main.alFiles = New ArrayList
+            main.getFiles(dir, True, New ArrayList({"*.sldprt", "*.sld*"}))
+            main.loadCP()
+        End Using
+        Assert.Equal(3, main.ds.Tables("swCP3report").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub OnlyPropertyCellsCanBeEditedAndColumnsAreAsWideAsTheirLongestValue()
         makeParts()
         openReport(dir, False, Sub(report)

@@ -11,8 +11,9 @@ Public Class dgTxtColStyle
     ByVal foreBrush As System.Drawing.Brush, ByVal alignToRight As Boolean)
 
         ' A locked row, found by its dirPath, is drawn red on grey. This takes priority over the
-        ' grey text used for read-only columns. rowNum indexes the table's Rows directly.
-        If CBool(main.dgRowsReadOnly(main.ds.Tables("swCP3report").Rows(rowNum).Item("dirPath"))) = True Then
+        ' grey text used for read-only columns. rowNum indexes the grid's sorted and filtered
+        ' view, source's list, which Mono's grid may still paint past just after a filter.
+        If rowNum < source.Count AndAlso CBool(main.dgRowsReadOnly(CType(source.List(rowNum), DataRowView).Item("dirPath"))) = True Then
             foreBrush = Brushes.IndianRed
             backBrush = Brushes.LightGray
         ElseIf [ReadOnly] = True Then
@@ -28,7 +29,7 @@ Public Class dgTxtColStyle
 
         ' Returning without calling the base Edit means no edit box opens in read-only columns or
         ' locked rows.
-        If [ReadOnly] = True Or CBool(main.dgRowsReadOnly(main.ds.Tables("swCP3report").Rows(rowNum).Item("dirPath"))) = True Then
+        If [ReadOnly] = True Or CBool(main.dgRowsReadOnly(CType(source.List(rowNum), DataRowView).Item("dirPath"))) = True Then
             Return
         End If
 

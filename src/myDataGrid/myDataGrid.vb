@@ -80,6 +80,9 @@ Namespace myDataGrid
         ' And to show pop-up menu items
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             isButtonDownEventOccured = True
+            ' Only a header pressed now captures a row or column, not the last hovered cell.
+            fromRow = -1
+            fromCol = -1
             Dim hti As HitTestInfo = MyBase.HitTest(e.X, e.Y) 'find out what's being clicked on
 
             isDrag = False
@@ -104,7 +107,8 @@ Namespace myDataGrid
                             drwMoveLocations(e.X, e.Y, True, fromRow + 1 & " -> " & hti.Row + 1, fgCol, bgCol)
                         Case MouseButtons.Right
                             fromRow = hti.Row
-                            menuShow(e.X, e.Y, "row")
+                            ' The empty new-record row below the rows has no file and no menu.
+                            If fromRow < main.dv.Count Then menuShow(e.X, e.Y, "row")
                         Case Else
                     End Select
 
@@ -151,7 +155,12 @@ Namespace myDataGrid
                         fromRow = hti.Row
                         fromCol = hti.Column
 
-                        toolTip1.SetToolTip(Me, CStr(_dt.Rows(fromRow)("fileName")))
+                        ' The grid shows main.dv, sorted and filtered; its empty new-record row has no file.
+                        If fromRow < main.dv.Count Then
+                            toolTip1.SetToolTip(Me, CStr(main.dv(fromRow)("fileName")))
+                        Else
+                            toolTip1.RemoveAll()
+                        End If
                     Case Else
 
                         toolTip1.RemoveAll()
@@ -291,7 +300,8 @@ Namespace myDataGrid
             ' Any active error handler is disabled, so a failure here propagates to the caller.
             On Error GoTo 0 ' turn off error handling
             ' -1 means no row or column was captured. A drop on the same position does nothing.
-            If fromRow < 0 Or toRow < 0 Or fromRow = toRow Then
+            ' So does the empty new-record row, which has no data row to move.
+            If fromRow < 0 Or toRow < 0 Or fromRow = toRow Or fromRow >= _dt.Rows.Count Then
                 Exit Sub
             End If
 
@@ -584,6 +594,10 @@ Namespace myDataGrid
                         TableStyles.Add(ts2)
 
                         'clear erased columns
+                        ' Their data columns take part in binding and XML export again.
+                        For Each erased As DataRow In main.dtErasedColumns.Rows
+                            _dt.Columns(CStr(erased("colName"))).ColumnMapping = MappingType.Element
+                        Next
                         main.dtErasedColumns.Clear()
                     Catch ex As System.Exception
                         MsgBox(ex.Message)
