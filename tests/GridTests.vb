@@ -45,24 +45,20 @@ Public Class GridTests
         If shownRows("fileName")(0) = CStr(myDataGrid.myDataGrid._dt.Rows(0)("fileName")) Then popMenu(dg, columnHeader(dg, 1), "S&ort Ascending")
     End Sub
 
-    ''' <summary>A point in the row header or, with column 0 or more, in a cell of the row; row 5 is the empty new-record row.</summary>
-    Private Shared Function inRow(ByVal dg As DataGrid, ByVal row As Integer, Optional ByVal column As Integer = -1) As Drawing.Point
-        Dim cell As Drawing.Rectangle = dg.GetCellBounds(Math.Min(row, 4), Math.Max(column, 0))
-        Return New Drawing.Point(If(column < 0, cell.X - 5, cell.X + 2), cell.Y + cell.Height \ 2 + (row - Math.Min(row, 4)) * cell.Height)
-    End Function
-
     <Fact>
     Public Sub HoveringACellShowsTheRowsFileName()
         makeFiveParts()
         openReport(dir, False, Sub(report)
                                    Dim tip As ToolTip = CType(privateField(report.dg, "toolTip1"), ToolTip)
+                                   ' Row 5 is the empty new-record row.
                                    For Each row As Integer In {2, 5, 0}
                                        ' Last, the rows are sorted.
                                        If row = 0 Then sortOutOfTableOrder(report.dg)
+                                       Dim inCell As Drawing.Point = report.dg.GetCellBounds(row, 3).Location + New Drawing.Size(2, 2)
                                        ' A click first ends any earlier right-click, whose release went to its menu.
-                                       mouse(report.dg, "OnMouseDown", MouseButtons.Left, inRow(report.dg, row, 3))
-                                       mouse(report.dg, "OnMouseUp", MouseButtons.Left, inRow(report.dg, row, 3))
-                                       mouse(report.dg, "OnMouseMove", MouseButtons.None, inRow(report.dg, row, 3))
+                                       mouse(report.dg, "OnMouseDown", MouseButtons.Left, inCell)
+                                       mouse(report.dg, "OnMouseUp", MouseButtons.Left, inCell)
+                                       mouse(report.dg, "OnMouseMove", MouseButtons.None, inCell)
                                        ' The empty new-record row has no file name.
                                        Assert.Equal(If(row = 5, "", shownRows("fileName")(row)), tip.GetToolTip(report.dg))
                                    Next
@@ -76,10 +72,11 @@ Public Class GridTests
                                    Dim before() As String = shownRows("fileName")
                                    Dim menu As ContextMenu = CType(privateField(report.dg, "mnuMyDG"), ContextMenu)
                                    menu.MenuItems.Clear()
-                                   mouse(report.dg, "OnMouseDown", MouseButtons.Right, inRow(report.dg, 5))
+                                   ' Row 5 is the empty new-record row.
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Right, rowHeader(report.dg, 5))
                                    Assert.Equal(0, menu.MenuItems.Count)
-                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, inRow(report.dg, 5))
-                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, inRow(report.dg, 1))
+                                   mouse(report.dg, "OnMouseDown", MouseButtons.Left, rowHeader(report.dg, 5))
+                                   mouse(report.dg, "OnMouseUp", MouseButtons.Left, rowHeader(report.dg, 1))
                                    Assert.Equal(before, shownRows("fileName"))
                                End Sub)
     End Sub
