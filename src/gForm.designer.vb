@@ -16,23 +16,23 @@ Partial Public Class gForm
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(gForm))
         Me.dg = New swCP3report.myDataGrid.myDataGrid()
         Me.MainMenu1 = New System.Windows.Forms.MainMenu()
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem15 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem16 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem13 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem14 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem17 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem5 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem9 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem6 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem7 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem11 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem12 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem10 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem3 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem8 = New System.Windows.Forms.MenuItem()
+        Me.mnuFile = New System.Windows.Forms.MenuItem()
+        Me.mnuSelDir = New System.Windows.Forms.MenuItem()
+        Me.mnuSepExport = New System.Windows.Forms.MenuItem()
+        Me.mnuExportCSV = New System.Windows.Forms.MenuItem()
+        Me.mnuExportHTML = New System.Windows.Forms.MenuItem()
+        Me.mnuExportSQL = New System.Windows.Forms.MenuItem()
+        Me.mnuExportXML = New System.Windows.Forms.MenuItem()
+        Me.mnuSepPrint = New System.Windows.Forms.MenuItem()
+        Me.mnuPrintSetup = New System.Windows.Forms.MenuItem()
+        Me.mnuPrintPreview = New System.Windows.Forms.MenuItem()
+        Me.mnuPrint = New System.Windows.Forms.MenuItem()
+        Me.mnuSepCPValues = New System.Windows.Forms.MenuItem()
+        Me.mnuReloadAll = New System.Windows.Forms.MenuItem()
+        Me.mnuSaveAll = New System.Windows.Forms.MenuItem()
+        Me.mnuSepQuit = New System.Windows.Forms.MenuItem()
+        Me.mnuQuit = New System.Windows.Forms.MenuItem()
+        Me.mnuAbout = New System.Windows.Forms.MenuItem()
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
         CType(Me.dg, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -56,93 +56,93 @@ Partial Public Class gForm
         '
         'MainMenu1
         '
-        Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem1, Me.MenuItem8})
+        Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuFile, Me.mnuAbout})
         '
-        'MenuItem1
+        'mnuFile
         '
-        Me.MenuItem1.Index = 0
-        Me.MenuItem1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem2, Me.MenuItem15, Me.MenuItem16, Me.MenuItem13, Me.MenuItem14, Me.MenuItem17, Me.MenuItem5, Me.MenuItem9, Me.MenuItem6, Me.MenuItem7, Me.MenuItem11, Me.MenuItem12, Me.MenuItem10, Me.MenuItem3, Me.MenuItem4})
-        Me.MenuItem1.Text = "&File"
+        Me.mnuFile.Index = 0
+        Me.mnuFile.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuSelDir, Me.mnuSepExport, Me.mnuExportCSV, Me.mnuExportHTML, Me.mnuExportSQL, Me.mnuExportXML, Me.mnuSepPrint, Me.mnuPrintSetup, Me.mnuPrintPreview, Me.mnuPrint, Me.mnuSepCPValues, Me.mnuReloadAll, Me.mnuSaveAll, Me.mnuSepQuit, Me.mnuQuit})
+        Me.mnuFile.Text = "&File"
         '
-        'MenuItem2
+        'mnuSelDir
         '
-        Me.MenuItem2.Index = 0
-        Me.MenuItem2.Text = "Select &Directory"
+        Me.mnuSelDir.Index = 0
+        Me.mnuSelDir.Text = "Select &Directory"
         '
-        'MenuItem15
+        'mnuSepExport
         '
-        Me.MenuItem15.Index = 1
-        Me.MenuItem15.Text = "-"
+        Me.mnuSepExport.Index = 1
+        Me.mnuSepExport.Text = "-"
         '
-        'MenuItem16
+        'mnuExportCSV
         '
-        Me.MenuItem16.Index = 2
-        Me.MenuItem16.Text = "Export &CSV File"
+        Me.mnuExportCSV.Index = 2
+        Me.mnuExportCSV.Text = "Export &CSV File"
         '
-        'MenuItem13
+        'mnuExportHTML
         '
-        Me.MenuItem13.Index = 3
-        Me.MenuItem13.Text = "Export &HTML File"
+        Me.mnuExportHTML.Index = 3
+        Me.mnuExportHTML.Text = "Export &HTML File"
         '
-        'MenuItem14
+        'mnuExportSQL
         '
-        Me.MenuItem14.Index = 4
-        Me.MenuItem14.Text = "Export &SQL Script File"
+        Me.mnuExportSQL.Index = 4
+        Me.mnuExportSQL.Text = "Export &SQL Script File"
         '
-        'MenuItem17
+        'mnuExportXML
         '
-        Me.MenuItem17.Index = 5
-        Me.MenuItem17.Text = "Export &XML File"
+        Me.mnuExportXML.Index = 5
+        Me.mnuExportXML.Text = "Export &XML File"
         '
-        'MenuItem5
+        'mnuSepPrint
         '
-        Me.MenuItem5.Index = 6
-        Me.MenuItem5.Text = "-"
+        Me.mnuSepPrint.Index = 6
+        Me.mnuSepPrint.Text = "-"
         '
-        'MenuItem9
+        'mnuPrintSetup
         '
-        Me.MenuItem9.Index = 7
-        Me.MenuItem9.Text = "Print Se&tup"
+        Me.mnuPrintSetup.Index = 7
+        Me.mnuPrintSetup.Text = "Print Se&tup"
         '
-        'MenuItem6
+        'mnuPrintPreview
         '
-        Me.MenuItem6.Index = 8
-        Me.MenuItem6.Text = "P&rint Preview"
+        Me.mnuPrintPreview.Index = 8
+        Me.mnuPrintPreview.Text = "P&rint Preview"
         '
-        'MenuItem7
+        'mnuPrint
         '
-        Me.MenuItem7.Index = 9
-        Me.MenuItem7.Text = "&Print"
+        Me.mnuPrint.Index = 9
+        Me.mnuPrint.Text = "&Print"
         '
-        'MenuItem11
+        'mnuSepCPValues
         '
-        Me.MenuItem11.Index = 10
-        Me.MenuItem11.Text = "-"
+        Me.mnuSepCPValues.Index = 10
+        Me.mnuSepCPValues.Text = "-"
         '
-        'MenuItem12
+        'mnuReloadAll
         '
-        Me.MenuItem12.Index = 11
-        Me.MenuItem12.Text = "Reload All CP Values"
+        Me.mnuReloadAll.Index = 11
+        Me.mnuReloadAll.Text = "Reload All CP Values"
         '
-        'MenuItem10
+        'mnuSaveAll
         '
-        Me.MenuItem10.Index = 12
-        Me.MenuItem10.Text = "Save All CP Values"
+        Me.mnuSaveAll.Index = 12
+        Me.mnuSaveAll.Text = "Save All CP Values"
         '
-        'MenuItem3
+        'mnuSepQuit
         '
-        Me.MenuItem3.Index = 13
-        Me.MenuItem3.Text = "-"
+        Me.mnuSepQuit.Index = 13
+        Me.mnuSepQuit.Text = "-"
         '
-        'MenuItem4
+        'mnuQuit
         '
-        Me.MenuItem4.Index = 14
-        Me.MenuItem4.Text = "Quit"
+        Me.mnuQuit.Index = 14
+        Me.mnuQuit.Text = "Quit"
         '
-        'MenuItem8
+        'mnuAbout
         '
-        Me.MenuItem8.Index = 1
-        Me.MenuItem8.Text = "&About"
+        Me.mnuAbout.Index = 1
+        Me.mnuAbout.Text = "&About"
         '
         'gForm
         '
@@ -165,22 +165,22 @@ Partial Public Class gForm
 
     Friend WithEvents dg As swCP3report.myDataGrid.myDataGrid
     Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem5 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem6 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem7 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem8 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem9 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem10 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem11 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem12 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem15 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem16 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem17 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFile As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSelDir As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSepQuit As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuQuit As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSepPrint As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuPrintPreview As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuPrint As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuAbout As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuPrintSetup As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSaveAll As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSepCPValues As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReloadAll As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSepExport As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuExportCSV As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuExportXML As System.Windows.Forms.MenuItem
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents MenuItem13 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem14 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuExportHTML As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuExportSQL As System.Windows.Forms.MenuItem
 End Class

@@ -119,7 +119,7 @@ Public Class gForm
 
 #Region "(Sub-ed handler) mnu_SelDir [Shows the treeView Dialog]"
 
-    Private Sub mnu_SelDir(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
+    Private Sub mnu_SelDir(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSelDir.Click
         ' This window stays hidden while the directory dialog is open.
         Me.Hide()
         oDirSel.Show()
@@ -128,7 +128,7 @@ Public Class gForm
 #End Region
 
 #Region "(Sub-ed handler) mnu_Exit [Exits the program]"
-    Private Sub mnu_Exit(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
+    Private Sub mnu_Exit(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuQuit.Click
         Me.dg.removeHandlers()
         GC.Collect()
         MyBase.Dispose(True)
@@ -149,18 +149,18 @@ Public Class gForm
         End With
     End Sub
 
-    Private Sub mnu_PrintSetup(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem9.Click
+    Private Sub mnu_PrintSetup(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPrintSetup.Click
         ' Resetting the flag forces the page setup dialog to appear again.
         aPrintObj.isPageSetupDone = False
         printSetup()
     End Sub
 
-    Private Sub mnu_PrintPreview(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
+    Private Sub mnu_PrintPreview(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPrintPreview.Click
         printSetup()
         ' Preview runs only if the setup dialog was not cancelled.
         If Not aPrintObj.isDialogCancel Then aPrintObj.PrintPreview()
     End Sub
-    Private Sub mnu_Print(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
+    Private Sub mnu_Print(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPrint.Click
 
         printSetup()
         If Not aPrintObj.isDialogCancel Then aPrintObj.Print()
@@ -169,7 +169,7 @@ Public Class gForm
 #End Region
 
 #Region "(Sub-ed handler) mnu_About [Shows the about dialog]"
-    Private Sub mnu_About(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
+    Private Sub mnu_About(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuAbout.Click
         Dim about As New about
         about.ShowDialog(Me)
         about.Dispose()
@@ -182,7 +182,7 @@ Public Class gForm
     ''' the cell being typed in, so Save writes it and Reload does not lose track of it. The special
     ''' columns are unlocked because the row's values are overwritten as a whole.
     ''' </summary>
-    Private Sub mnu_Reload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem12.Click, MenuItem10.Click
+    Private Sub mnu_Reload(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuReloadAll.Click, mnuSaveAll.Click
         Dim dRow As DataRow, dRow1 As DataRow, dirPath As String, i As Integer
         Me.dg.EndEdit(Me.dg.TableStyles("swCP3report").GridColumnStyles(Me.dg.CurrentCell.ColumnNumber), Me.dg.CurrentCell.RowNumber, False)
         unlockSpecialColumns()
@@ -190,7 +190,7 @@ Public Class gForm
         For i = 0 To ds.Tables("swCP3report").Rows.Count - 1
             dRow = ds.Tables("swCP3report").Rows(i)
             dirPath = dRow.Item("dirPath").ToString
-            If sender Is MenuItem10 Then
+            If sender Is mnuSaveAll Then
                 rwCustomProperties(dirPath, dRow, RW_mode.write)
             Else
                 ' Reload reads into a fresh row, then copies it over the existing one. serNum is
@@ -211,7 +211,7 @@ Public Class gForm
 #End Region
 
 #Region "exportCSV Sub"
-    Private Sub exportCSV(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
+    Private Sub exportCSV(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuExportCSV.Click
         Dim dTblStyle As DataGridTableStyle = Me.dg.TableStyles("swCP3report")
         Dim columnName As String
         Dim gcoll As GridColumnStylesCollection = dTblStyle.GridColumnStyles
@@ -284,7 +284,7 @@ Public Class gForm
 #End Region
 
 #Region "exportHTML Sub"
-    Private Sub exportHTML(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
+    Private Sub exportHTML(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuExportHTML.Click
         Dim dTblStyle As DataGridTableStyle = Me.dg.TableStyles("swCP3report")
         Dim columnName As String
         Dim gcoll As GridColumnStylesCollection = dTblStyle.GridColumnStyles
@@ -386,7 +386,7 @@ Public Class gForm
 #End Region
 
 #Region "exportSQL Sub"
-    Private Sub exportSQL(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
+    Private Sub exportSQL(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuExportSQL.Click
         Dim dTblStyle As DataGridTableStyle = Me.dg.TableStyles("swCP3report")
         Dim columnName As String
         Dim gcoll As GridColumnStylesCollection = dTblStyle.GridColumnStyles
@@ -482,7 +482,7 @@ Public Class gForm
 #End Region
 
 #Region "writeXML Sub"
-    Private Sub writeXML(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+    Private Sub writeXML(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuExportXML.Click
         Dim oXMLDlg As New SaveFileDialog
 
         With oXMLDlg

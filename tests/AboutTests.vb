@@ -25,7 +25,7 @@ Public Class AboutTests
                                                       Next
                                                       about.btnOK.PerformClick()
                                                   End Sub)
-                                       report.MenuItem8.PerformClick()
+                                       report.mnuAbout.PerformClick()
                                    End Sub)
         Finally
             Environment.SetEnvironmentVariable("PATH", path0)

@@ -23,7 +23,7 @@ Public Class ExportTests
                                               End Sub)
                                    popMenu(dg, columnHeader(dg, Array.IndexOf(gridColumns(dg), "Material")), "Se&lect Rows...")
                                    popMenu(dg, columnHeader(dg, Array.IndexOf(gridColumns(dg), "ApprovedBy")), "&Don't Export or Print This Column")
-                                   Dim menus() As MenuItem = {report.MenuItem16, report.MenuItem13, report.MenuItem14, report.MenuItem17}
+                                   Dim menus() As MenuItem = {report.mnuExportCSV, report.mnuExportHTML, report.mnuExportSQL, report.mnuExportXML}
                                    For i As Integer = 0 To 3
                                        saveAs(files(i))
                                        menus(i).PerformClick()
@@ -36,12 +36,12 @@ Public Class ExportTests
                                                   message = messageText(box)
                                                   box.Close()
                                               End Sub, GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBoxForm"))
-                                   report.MenuItem17.PerformClick()
+                                   report.mnuExportXML.PerformClick()
                                    checkDialogs()
                                    ' With no rows shown, the SQL script has no INSERT statement.
                                    main.dv.RowFilter = "PartNo = 'none'"
                                    saveAs(files(4))
-                                   report.MenuItem14.PerformClick()
+                                   report.mnuExportSQL.PerformClick()
                                    checkDialogs()
                                End Sub)
 

@@ -31,7 +31,7 @@ Public Class PrintTests
                                                   setupTitle = setup.Text
                                                   clickButton(setup, "Cancel")
                                               End Sub)
-                                   report.MenuItem9.PerformClick()
+                                   report.mnuPrintSetup.PerformClick()
                                    checkDialogs()
 
                                    ' The preview draws, and so counts, its pages when it is first painted.
@@ -46,7 +46,7 @@ Public Class PrintTests
                                                              End Sub, GetType(PrintPreviewDialog), Function() drawn)
                                                   clickButton(setup, "OK")
                                               End Sub)
-                                   report.MenuItem6.PerformClick()
+                                   report.mnuPrintPreview.PerformClick()
                                    checkDialogs()
                                    ' 41 rows, of which 40 fit a printed page, and two sections of columns.
                                    Assert.Equal(2, privateField(printer, "pageNum"))
@@ -57,7 +57,7 @@ Public Class PrintTests
                                    document.Print()
                                    Assert.Equal(4, CType(document.PrintController, Drawing.Printing.PreviewPrintController).GetPreviewPageInfo.Length)
                                    document.PrintController = controller
-                                   report.MenuItem7.PerformClick()
+                                   report.mnuPrint.PerformClick()
                                End Sub)
 
         Assert.Equal("Page Setup", setupTitle)

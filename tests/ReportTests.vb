@@ -78,9 +78,9 @@ Public Class ReportTests
         openReport(dir, True, Sub(report)
                                   bracket()("Material") = "Brass"
                                   bracket()("CheckedBy") = DBNull.Value
-                                  report.MenuItem10.PerformClick()
+                                  report.mnuSaveAll.PerformClick()
                                   bracket()("Material") = "Lead"
-                                  report.MenuItem12.PerformClick()
+                                  report.mnuReloadAll.PerformClick()
                                   Assert.Equal("Brass", bracket()("Material"))
                               End Sub)
 
@@ -142,7 +142,7 @@ Public Class ReportTests
 
         Dim sel As fDirSel = openReport(dir, False, Sub(report)
                                                         first = report
-                                                        report.MenuItem2.PerformClick()
+                                                        report.mnuSelDir.PerformClick()
                                                         selShown = main.oDirSel.Visible And Not report.Visible
                                                     End Sub)
         Assert.True(selShown)
