@@ -20,8 +20,8 @@ Partial Public Class About
     Friend WithEvents lblVersion As System.Windows.Forms.Label
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
-    Friend WithEvents LinkLabel2 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkWeb As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkMail As System.Windows.Forms.LinkLabel
     Friend WithEvents lblCopyright As System.Windows.Forms.Label
     Friend WithEvents btnOK As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
@@ -29,8 +29,8 @@ Partial Public Class About
         Me.lblVersion = New System.Windows.Forms.Label
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
         Me.Label1 = New System.Windows.Forms.Label
-        Me.LinkLabel1 = New System.Windows.Forms.LinkLabel
-        Me.LinkLabel2 = New System.Windows.Forms.LinkLabel
+        Me.lnkWeb = New System.Windows.Forms.LinkLabel
+        Me.lnkMail = New System.Windows.Forms.LinkLabel
         Me.lblCopyright = New System.Windows.Forms.Label
         Me.btnOK = New System.Windows.Forms.Button
         Me.GroupBox1.SuspendLayout()
@@ -46,8 +46,8 @@ Partial Public Class About
         'GroupBox1
         '
         Me.GroupBox1.Controls.Add(Me.Label1)
-        Me.GroupBox1.Controls.Add(Me.LinkLabel1)
-        Me.GroupBox1.Controls.Add(Me.LinkLabel2)
+        Me.GroupBox1.Controls.Add(Me.lnkWeb)
+        Me.GroupBox1.Controls.Add(Me.lnkMail)
         Me.GroupBox1.Location = New System.Drawing.Point(8, 48)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(296, 152)
@@ -61,24 +61,24 @@ Partial Public Class About
         Me.Label1.Size = New System.Drawing.Size(280, 16)
         Me.Label1.TabIndex = 0
         '
-        'LinkLabel1
+        'lnkWeb
         '
-        Me.LinkLabel1.Location = New System.Drawing.Point(96, 64)
-        Me.LinkLabel1.Name = "LinkLabel1"
-        Me.LinkLabel1.Size = New System.Drawing.Size(112, 16)
-        Me.LinkLabel1.TabIndex = 1
-        Me.LinkLabel1.TabStop = True
-        Me.LinkLabel1.Text = "http://swcp3.example"
+        Me.lnkWeb.Location = New System.Drawing.Point(96, 64)
+        Me.lnkWeb.Name = "lnkWeb"
+        Me.lnkWeb.Size = New System.Drawing.Size(112, 16)
+        Me.lnkWeb.TabIndex = 1
+        Me.lnkWeb.TabStop = True
+        Me.lnkWeb.Text = "http://swcp3.example"
         '
-        'LinkLabel2
+        'lnkMail
         '
-        Me.LinkLabel2.LinkArea = New System.Windows.Forms.LinkArea(0, 19)
-        Me.LinkLabel2.Location = New System.Drawing.Point(16, 112)
-        Me.LinkLabel2.Name = "LinkLabel2"
-        Me.LinkLabel2.Size = New System.Drawing.Size(264, 24)
-        Me.LinkLabel2.TabIndex = 2
-        Me.LinkLabel2.TabStop = True
-        Me.LinkLabel2.Text = "mailto:info@swcp3.example"
+        Me.lnkMail.LinkArea = New System.Windows.Forms.LinkArea(0, 19)
+        Me.lnkMail.Location = New System.Drawing.Point(16, 112)
+        Me.lnkMail.Name = "lnkMail"
+        Me.lnkMail.Size = New System.Drawing.Size(264, 24)
+        Me.lnkMail.TabIndex = 2
+        Me.lnkMail.TabStop = True
+        Me.lnkMail.Text = "mailto:info@swcp3.example"
         '
         'lblCopyright
         '

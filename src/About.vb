@@ -21,8 +21,8 @@ Partial Public Class About
 
     End Sub
 
-    Private Sub linkLabel1_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        Dim url As String = Me.LinkLabel1.Text
+    Private Sub lnkWeb_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkWeb.LinkClicked
+        Dim url As String = Me.lnkWeb.Text
         ' Only the text before the first space is opened, so a label may show extra words after
         ' its address.
         If url.IndexOf(" ") >= 0 Then url = VB.Left(url, url.IndexOf(" "))
@@ -31,8 +31,8 @@ Partial Public Class About
         VB.Shell("rundll32 url.dll,FileProtocolHandler " & url, AppWinStyle.NormalFocus)
     End Sub
 
-    Private Sub linkLabel2_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
-        Dim url As String = Me.LinkLabel2.Text
+    Private Sub lnkMail_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkMail.LinkClicked
+        Dim url As String = Me.lnkMail.Text
         If url.IndexOf(" ") >= 0 Then url = VB.Left(url, url.IndexOf(" "))
         VB.Shell("rundll32 url.dll,FileProtocolHandler " & url, AppWinStyle.NormalFocus)
     End Sub

@@ -20,7 +20,7 @@ Public Class AboutTests
                                                       Dim about As About = CType(dlg, About)
                                                       version = about.lblVersion.Text
                                                       copyright = about.lblCopyright.Text
-                                                      For Each link As LinkLabel In {about.LinkLabel1, about.LinkLabel2}
+                                                      For Each link As LinkLabel In {about.lnkWeb, about.lnkMail}
                                                           callPrivate(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
                                                       Next
                                                       about.btnOK.PerformClick()
