@@ -15,8 +15,8 @@ Partial Class selRows
     Friend WithEvents cancel As System.Windows.Forms.Button
     Friend WithEvents value As System.Windows.Forms.ComboBox
     Friend WithEvents keyDisplay As System.Windows.Forms.Label
-    Friend WithEvents rbOR As System.Windows.Forms.RadioButton
     Friend WithEvents rbAND As System.Windows.Forms.RadioButton
+    Friend WithEvents rbOR As System.Windows.Forms.RadioButton
     Friend WithEvents rbNONE As System.Windows.Forms.RadioButton
     Friend WithEvents gbSelType As System.Windows.Forms.GroupBox
     Friend WithEvents bAdd As System.Windows.Forms.Button
@@ -37,8 +37,8 @@ Partial Class selRows
         Me.keyDisplay = New System.Windows.Forms.Label()
         Me.gbSelType = New System.Windows.Forms.GroupBox()
         Me.rbNONE = New System.Windows.Forms.RadioButton()
-        Me.rbAND = New System.Windows.Forms.RadioButton()
         Me.rbOR = New System.Windows.Forms.RadioButton()
+        Me.rbAND = New System.Windows.Forms.RadioButton()
         Me.bAdd = New System.Windows.Forms.Button()
         Me.selNOT = New System.Windows.Forms.Button()
         Me.gbSelType.SuspendLayout()
@@ -82,8 +82,8 @@ Partial Class selRows
         'gbSelType
         '
         Me.gbSelType.Controls.Add(Me.rbNONE)
-        Me.gbSelType.Controls.Add(Me.rbAND)
         Me.gbSelType.Controls.Add(Me.rbOR)
+        Me.gbSelType.Controls.Add(Me.rbAND)
         Me.gbSelType.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.gbSelType.Location = New System.Drawing.Point(8, 48)
         Me.gbSelType.Name = "gbSelType"
@@ -100,21 +100,21 @@ Partial Class selRows
         Me.rbNONE.TabIndex = 11
         Me.rbNONE.Text = "None"
         '
-        'rbAND
-        '
-        Me.rbAND.Location = New System.Drawing.Point(120, 20)
-        Me.rbAND.Name = "rbAND"
-        Me.rbAND.Size = New System.Drawing.Size(56, 20)
-        Me.rbAND.TabIndex = 10
-        Me.rbAND.Text = "OR"
-        '
         'rbOR
         '
-        Me.rbOR.Location = New System.Drawing.Point(208, 20)
+        Me.rbOR.Location = New System.Drawing.Point(120, 20)
         Me.rbOR.Name = "rbOR"
         Me.rbOR.Size = New System.Drawing.Size(56, 20)
-        Me.rbOR.TabIndex = 9
-        Me.rbOR.Text = "AND"
+        Me.rbOR.TabIndex = 10
+        Me.rbOR.Text = "OR"
+        '
+        'rbAND
+        '
+        Me.rbAND.Location = New System.Drawing.Point(208, 20)
+        Me.rbAND.Name = "rbAND"
+        Me.rbAND.Size = New System.Drawing.Size(56, 20)
+        Me.rbAND.TabIndex = 9
+        Me.rbAND.Text = "AND"
         '
         'bAdd
         '

@@ -763,10 +763,10 @@ Namespace myDataGrid
                             ' Single quotes are doubled to form a filter literal. For example,
                             ' bolt's becomes 'bolt''s'.
                             temp = Replace(temp, "'", "''")
-                            If rwvSelRows.rbAND.Checked = True Then
+                            If rwvSelRows.rbOR.Checked = True Then
                                 main.dv.RowFilter = main.dv.RowFilter & " OR (" & colName & term & "'" & _
                                             temp & "')"
-                            ElseIf rwvSelRows.rbOR.Checked = True Then
+                            ElseIf rwvSelRows.rbAND.Checked = True Then
                                 ' The selection so far is grouped, so that AND narrows all of it.
                                 main.dv.RowFilter = "(" & main.dv.RowFilter & ") AND (" & colName & term & "'" & _
                                             temp & "')"
