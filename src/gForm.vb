@@ -105,12 +105,12 @@ Public Class gForm
 
 #End Region
 
-#Region "Enclosed sub 'gForm_click'"
+#Region "Enclosed sub 'gForm_Closed'"
     ''' <summary>
     ''' This runs when the window has closed. End then stops the whole program, so closing this
     ''' window quits.
     ''' </summary>
-    Private Sub gForm_click(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
+    Private Sub gForm_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
         Me.dg.removeHandlers()
         GC.Collect()
         End
