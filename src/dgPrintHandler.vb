@@ -204,10 +204,10 @@ Public Class dgPrintHandler
     Private Sub PrintDataSet(ByVal Sender As Object, ByVal ev As PrintPageEventArgs) Handles myDocumentToPrint.PrintPage
         ' Runs once per printed sheet. The only state carried between sheets is
         ' iStartColumnInPage, iStartRowInPage, pageNum and pageSec.
-        Dim headerHeight, maxWidth, txtHeight As Single
+        Dim headerHeight, maxHeight As Single
 
         Dim marginLeft, marginTop, marginRight, marginBottom As Single
-        Dim boundsWidth, boundsHeight As Single
+        Dim boundsWidth As Single
 
         Dim headerBounds, footerBounds As RectangleF
 
@@ -227,8 +227,6 @@ Public Class dgPrintHandler
         'holds xy per cell per row or column
         Dim cellRect, cellTextRect, detailCellBounds As RectangleF
 
-        Dim dataGridBoundsHeight As Single
-
         Dim isMorePagesInColumn, isMorePagesInRow As Boolean
         Dim txtBrush, fillBrush As Brush
         Dim drawPen As Pen
@@ -240,7 +238,6 @@ Public Class dgPrintHandler
             'get sizes which will hold header and footer info
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             headerHeight = headerFont.GetHeight(ev.Graphics)
-            txtHeight = txtFont.GetHeight(ev.Graphics)
 
             '''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             'Set bounds 
@@ -250,7 +247,6 @@ Public Class dgPrintHandler
             marginRight = ev.MarginBounds.Right
             marginBottom = ev.MarginBounds.Bottom
             boundsWidth = marginRight - marginLeft
-            boundsHeight = marginBottom - marginTop
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             'Set Rect for Header
@@ -328,10 +324,7 @@ Public Class dgPrintHandler
 
             ' The lowest y at which a row may still start. It keeps two header lines clear above
             ' the bottom margin for the footer.
-            maxWidth = marginBottom - 2 * headerHeight  'constant -- the ending max height of a cell or header
-
-            'determine datagrid bounds
-            dataGridBoundsHeight = maxWidth - printRowWidthStartY
+            maxHeight = marginBottom - 2 * headerHeight  'constant -- the ending max height of a cell or header
 
             'get dataset, datagrid for data, dataRows, and no. of rows
             dt = myDataSetToPrint.Tables("swCP3report")
@@ -360,7 +353,7 @@ Public Class dgPrintHandler
                 cellRect.Width = boundsWidth
                 cellRect.Height = dataRowSingleLineHeight
 
-                If cellRect.Y > maxWidth Then
+                If cellRect.Y > maxHeight Then
                     Exit For
                 End If
 
@@ -417,7 +410,7 @@ Public Class dgPrintHandler
                         detailCellBounds.Width = cellTextRect.Width
                         detailCellBounds.Height = cellTextRect.Height
 
-                        If detailCellBounds.Y > maxWidth Then
+                        If detailCellBounds.Y > maxHeight Then
                             Exit For
                         End If
 
