@@ -40,10 +40,6 @@ Public Class fDirSel
             frameSel.Items.Add(attributeNodes.GetNamedItem("name").Value)
         Next
 
-        attributeNodes = Nothing
-        oNode = Nothing
-        allNodes = Nothing
-
         ' If any saved setting cannot be restored, all three fall back to defaults. Examples are a
         ' folder that is gone or a frame index beyond the list.
         Try
@@ -113,7 +109,6 @@ Public Class fDirSel
         createDS()
 
         alFiles = New ArrayList
-        alFiles.Clear()
 
         Dim alFileExt As New ArrayList
         alFileExt.Add("*.sldprt")

@@ -240,11 +240,6 @@ Partial Module main
             Next
         Next
 
-        colProp = Nothing
-        attribs = Nothing
-        tmpNode = Nothing
-        oNode = Nothing
-        oNodes = Nothing
         ' Path and name stay read-only except while loadCP fills rows.
         lockSpecialColumns()
 

@@ -25,7 +25,7 @@ Public Class showRC
         Next
         Dim i As Integer = arSelected.Count - 1
         If lbRC.DataSource Is dtErasedRows Then
-            Dim row As DataRow = dtErasedRows.NewRow
+            Dim row As DataRow
             While i >= 0
                 row = dtErasedRows.Rows(arSelected(i))
                 ' A DataRow belongs to one table only, so its values are copied into a new report
@@ -35,7 +35,7 @@ Public Class showRC
                 i = i - 1
             End While
         Else
-            Dim row As DataRow = dtErasedColumns.NewRow
+            Dim row As DataRow
             While i >= 0
                 row = dtErasedColumns.Rows(arSelected(i))
                 ' The column shown again takes part in binding and XML export again.

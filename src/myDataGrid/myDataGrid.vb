@@ -406,8 +406,6 @@ Namespace myDataGrid
 
                     mnuMyDG.MenuItems.Add("-")
 
-                    ts = TableStyles.Item("swCP3report")
-
                     Dim mn As String = ts.GridColumnStyles(fromCol).MappingName
 
                     menuItem = mnuMyDG.MenuItems.Add(SORT_ASC)
@@ -551,7 +549,7 @@ Namespace myDataGrid
                         'create show column set box
                         displaySelBox(main.dtErasedColumns, "colDisplayName", "colName", main.arSelected)
 
-                        Dim newRow As DataRow = main.dtErasedColumns.NewRow
+                        Dim newRow As DataRow
                         Try
                             ' cycle though original column style colms and add each one, then remove the erased ones
                             Dim i As Int32
@@ -573,7 +571,6 @@ Namespace myDataGrid
                 Case SHOW_ALL_COLS
                     Dim ts2 As DataGridTableStyle
                     Dim ts1 As DataGridTableStyle = originalTableStyle
-                    ts1.MappingName = originalTableStyle.MappingName
 
                     ts2 = New DataGridTableStyle()
 
@@ -608,7 +605,7 @@ Namespace myDataGrid
                     Dim dataArray() As Object
                     ' Rows.Add(Object()) maps values by position, so dtErasedRows must have the
                     ' same column order as _dt.
-                    dataArray = _dt.Rows(CInt(fromRow)).ItemArray
+                    dataArray = _dt.Rows(fromRow).ItemArray
                     main.dtErasedRows.Rows.Add(dataArray)
                     _dt.Rows.RemoveAt(fromRow)
                     updateDS()
@@ -631,13 +628,13 @@ Namespace myDataGrid
 
                 Case RELOAD_ROW
                     ' Update Row From Document
-                    Dim drowOld As DataRow = _dt.Rows.Item(CInt(fromRow)) ' get current row
+                    Dim drowOld As DataRow = _dt.Rows.Item(fromRow) ' get current row
                     ' The row is rebuilt from the file into a new row. Only serNum is carried over
                     ' from the current values.
                     Dim drowNew As DataRow = _dt.NewRow ' make temp row
 
                     ' update current row from document
-                    Dim dirPath As String = CStr(drowOld.Item("dirPath").ToString) ' get dirPath
+                    Dim dirPath As String = drowOld.Item("dirPath").ToString ' get dirPath
                     ' The special columns are unlocked so the read can fill every cell, and they
                     ' are locked again after the copy.
                     main.unlockSpecialColumns() ' allo cell modifications
@@ -655,12 +652,12 @@ Namespace myDataGrid
                 Case SAVE_ROW
                     ' The pending cell edit is committed first, so a value still being typed is
                     ' part of what gets written.
-                    Me.EndEdit(TableStyles.Item("swCP3report").GridColumnStyles(CurrentCell.ColumnNumber), CInt(fromRow), False)
+                    Me.EndEdit(TableStyles.Item("swCP3report").GridColumnStyles(CurrentCell.ColumnNumber), fromRow, False)
 
                     ' save current row values to document
-                    Dim drow As DataRow = _dt.Rows.Item(CInt(fromRow)) ' get current row
+                    Dim drow As DataRow = _dt.Rows.Item(fromRow) ' get current row
 
-                    Dim dirPath As String = CStr(drow.Item("dirPath").ToString) ' get dirPath
+                    Dim dirPath As String = drow.Item("dirPath").ToString ' get dirPath
                     main.rwCustomProperties(dirPath, drow, main.RW_mode.write) ' write row definitions to file
 
                     System.GC.Collect()
@@ -754,7 +751,6 @@ Namespace myDataGrid
                     Dim term As String
                     Dim temp As String
                     temp = rwvSelRows.value.Text ' get value(s) selected in combobox
-                    term = " = "
                     ' isNOT switches the comparison from = to <>.
                     term = CStr(IIf(rwvSelRows.isNOT = True, " <> ", " = "))
                     ' verify value in row filter valid and create new row filter from it
@@ -782,7 +778,6 @@ Namespace myDataGrid
 
                     ' clean-up temp form
                     rwvSelRows.Dispose()
-                    rwvSelRows = Nothing
 
                 Case SELECT_RESET       ' resets selecting to the original selection
 
@@ -872,11 +867,8 @@ Namespace myDataGrid
 
             ' This looks up the same object reference that attachHandler used as the key. Removing
             ' a key that is absent does nothing.
-            Dim swEvt As swEvents.swEventHandler = CType(swOpenDocs.Item(model), swEvents.swEventHandler)
             swOpenDocs.Remove(model)
 
-            swEvt = Nothing
-            model = Nothing
             Me.Refresh()
         End Function
 
@@ -909,7 +901,7 @@ Namespace myDataGrid
         Private Function getColNameFromGrid(ByVal colNum As Int32) As String
             Dim tb As DataGridTableStyle = TableStyles.Item("swCP3report")
 
-            getColNameFromGrid = tb.GridColumnStyles(fromCol).MappingName
+            getColNameFromGrid = tb.GridColumnStyles(colNum).MappingName
         End Function
 
     End Class
