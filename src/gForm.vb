@@ -84,7 +84,7 @@ Public Class gForm
         dcTblStyle.Dispose()
         ' When subfolders are included, the title shows the lower-cased start folder followed by
         ' \...
-        Me.Text = "swCP3report 1.20 [" & LCase(startDir) & IIf(isRecurse, "\...]", "]")
+        Me.Text = "swCP3report " & APP_VERSION & " [" & LCase(startDir) & IIf(isRecurse, "\...]", "]")
 
         Me.dg.CaptionVisible = False
         Me.dg.ReadOnly = False
@@ -228,9 +228,8 @@ Public Class gForm
             .ValidateNames = True
         End With
 
-        ' DialogResult.OK has the value 1; any other result, such as Cancel, ends the export
-        ' without creating a file.
-        If saveFileDlg.ShowDialog <> 1 Then Exit Sub
+        ' Any result other than OK, such as Cancel, ends the export without creating a file.
+        If saveFileDlg.ShowDialog <> DialogResult.OK Then Exit Sub
 
         Dim oStream As IO.StreamWriter
         Try
@@ -300,7 +299,7 @@ Public Class gForm
             .ValidateNames = True
         End With
 
-        If saveFileDlg.ShowDialog <> 1 Then Exit Sub
+        If saveFileDlg.ShowDialog <> DialogResult.OK Then Exit Sub
 
         Dim oStream As IO.StreamWriter
         Try
@@ -402,7 +401,7 @@ Public Class gForm
             .ValidateNames = True
         End With
 
-        If saveFileDlg.ShowDialog <> 1 Then Exit Sub
+        If saveFileDlg.ShowDialog <> DialogResult.OK Then Exit Sub
 
         Dim oStream As IO.StreamWriter
         Try
@@ -495,7 +494,7 @@ Public Class gForm
             .ValidateNames = True
         End With
 
-        If oXMLDlg.ShowDialog <> 1 Then Exit Sub
+        If oXMLDlg.ShowDialog <> DialogResult.OK Then Exit Sub
 
         Dim ds1 As DataSet
         ' Clone copies the tables and columns but no rows. Rows are added afterwards from the

@@ -92,7 +92,7 @@ Namespace myDataGrid
                     ' row dragging is refused while the view has a sort or a row filter.
                     If main.dv.Sort <> Nothing Or main.dv.RowFilter <> Nothing Then
                         Me.Refresh()
-                        drawTip("NOT AVAILABLE!" & Chr(13) & Chr(10) & _
+                        drawTip("NOT AVAILABLE!" & vbCrLf & _
                                 "[Row Sort/ Selection Filters are On]", e.X, e.Y, fgCol, bgCol) ' draw tootip
                         Exit Sub
                     End If
@@ -173,7 +173,7 @@ Namespace myDataGrid
                 Case HitTestType.RowHeader
                     If main.dv.Sort <> Nothing Or main.dv.RowFilter <> Nothing Then
                         Me.Refresh()
-                        drawTip("NOT AVAILABLE!" & Chr(13) & Chr(10) & _
+                        drawTip("NOT AVAILABLE!" & vbCrLf & _
                                 "[Row Sort/ Selection Filters are On]", e.X, e.Y, fgCol, bgCol)
                         Exit Sub
                     End If
