@@ -1,6 +1,6 @@
 Public Class gForm
 
-    'NEW -- printing stuff
+    'printing stuff
     Private aPrintObj As New dgPrintHandler
     Dim dcTblStyle As DataGridTableStyle
 
